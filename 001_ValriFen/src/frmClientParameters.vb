@@ -1,0 +1,46 @@
+Public Class frmClientParameters
+    Dim X As Integer
+
+    Private Sub frmClientServerParameters_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+
+        chkUseCache.Checked = gblnUseCache
+    End Sub
+
+    Private Sub btnChange_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChange.Click
+        ' Any error, including one from writing the settings file, is skipped, so the dialog
+        ' closes either way.
+        On Error Resume Next
+        gblnUseCache = chkUseCache.Checked
+
+        subUpdateIniFile()
+
+
+        Me.Close()
+    End Sub
+
+    Private Sub txtUser_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+        e.Handled = fnCheckNameBoxKeypress(e.KeyChar)
+    End Sub
+
+    Private Sub txtPassword_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+        e.Handled = fnCheckNameBoxKeypress(e.KeyChar)
+    End Sub
+
+    Public Sub New()
+
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        subResourcesInitialization(Me, 0, Me.Name)
+        subResourcesInitialization(Me.components, 7, Me.Name)
+    End Sub
+
+    Private Sub txtMaxEvents_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+        X = AscW(e.KeyChar)
+        ' Only codes 48-57 (digits 0-9) and 8 (Backspace) get through; for example 'a' is 97 and
+        ' is dropped.
+        e.Handled = (X < 48 Or X > 57) And X <> 8
+    End Sub
+
+End Class

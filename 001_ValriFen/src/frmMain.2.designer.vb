@@ -1,0 +1,53 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnuMain As System.Windows.Forms.MenuStrip
+    Friend WithEvents mnuFile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents scMain As System.Windows.Forms.SplitContainer
+    Friend WithEvents scLeft As System.Windows.Forms.SplitContainer
+    Friend WithEvents mnuView As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ilIkoni As System.Windows.Forms.ImageList
+    Friend WithEvents cmsPortals As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmiAddPortal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsPortal As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmiAddReader As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiEditPortal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiDeletePortal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents dgvEvents As System.Windows.Forms.DataGridView
+    Friend WithEvents Portal As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents cmsReaderItem As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmiReaderItemProperties As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ssStatus As System.Windows.Forms.StatusStrip
+    Friend WithEvents tsslLogin As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents mnuSettings As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsOperators As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmiOperatorsAdd As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsOperator As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmiOperatorProperties As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiDeleteOperator As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiChangeOperatorPassword As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsAccessLevels As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmsAccessLevel As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmiAccessLevelAddAL As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiALProperties As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiALDelete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiWiegand As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiReader_Online As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiReader_Firmware_Update As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiReader_Send_Configuration As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiSystem_Parameters As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiClear_Events As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiReader_Read_Properties As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiHelp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiAboutPROS As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsDepartments As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmiDepartments_Add As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsDepartment As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmiDepartment_Edit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiDepartment_Delete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiMaska As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiStyle As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiSearchControllers As System.Windows.Forms.ToolStripMenuItem
+End Class
