@@ -64,7 +64,7 @@ Partial Public Class frmKomunikacija
                 If Not IsNothing(aRowReader) Then
                     ' Blocks the calling thread for 10 seconds before reconfiguring the reader.
                     Thread.Sleep(10000)
-                    subConfigure_Readers(gintClientWhoSentCommand_Operator, aRowReader)
+                    subConfigure_Readers(intClientNowLoop, aRowReader)
                 End If
             End If
         Catch ex As Exception

@@ -311,7 +311,7 @@ Partial Public Class frmKomunikacija
                         Dim intPrst = BitConverter.ToInt32(garrCommandFromClient, 10)
                         Dim bytNo = garrCommandFromClient(14)
 
-                        If fnGet_Template_By_Swipe(rowR, intUser) Then
+                        If fnGet_Template_By_Swipe(rowR, rowR("Portal")) Then
                             glistMessageForClient.Clear()
                             With glistMessageForClient
                                 .Add(115)
