@@ -1,0 +1,6 @@
+' Only what the other files use of this missing form, so that the client builds; the form and its job are
+' written with issue 10 [users].
+Public Class frmCamera
+    Inherits Form
+
+End Class
