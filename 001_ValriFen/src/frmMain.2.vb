@@ -50,9 +50,9 @@ Partial Public Class frmMain
         If IO.Directory.Exists(strServersPath) Then
             Dim f() As String = IO.Directory.GetDirectories(strServersPath)
             For Each s As String In f
-                Dim m As String = s + "\" + CStr(gstrLanguageNumber) + ".tla"
-                ' Only the file named after the newly chosen language number is removed from each
-                ' server folder. Other languages' files stay.
+                Dim m As String = s + "\8.tla"
+                ' Only the Events table (8.tla), whose texts follow the language, is removed from each
+                ' server folder, so the next connection fetches it in the new language.
                 If IO.File.Exists(m) = True Then IO.File.Delete(m)
             Next
         End If
