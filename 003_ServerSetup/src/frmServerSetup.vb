@@ -12,7 +12,7 @@ Imports System.Data.SqlClient
 Public Class frmServerSetup
 
     Dim scBMCS As ServiceProcess.ServiceController
-    Dim WaitTime As TimeSpan
+    Dim WaitTime As TimeSpan = TimeSpan.FromSeconds(10)
     ''' <summary>
     ''' Holds the last key code, shared by both server port handlers.
     ''' </summary>
@@ -509,9 +509,9 @@ Public Class frmServerSetup
                 End If
             End If
 
-            ' Both paths are wrapped in quotes so an install directory with spaces stays one
+            ' The server's path is wrapped in quotes so an install directory with spaces stays one
             ' argument.
-            System.Diagnostics.Process.Start("""" & My.Application.Info.DirectoryPath & "\nssm.exe""" _
+            System.Diagnostics.Process.Start(My.Application.Info.DirectoryPath & "\nssm.exe" _
                     , "install VALRALIXCS """ & My.Application.Info.DirectoryPath & "\Valralix Server.exe""")
 
             ' Same bounded wait as in removal, this time for the installed service to appear. If
@@ -623,7 +623,7 @@ Public Class frmServerSetup
                     End If
                 End If
 
-                System.Diagnostics.Process.Start("""" & My.Application.Info.DirectoryPath & "\nssm.exe""" _
+                System.Diagnostics.Process.Start(My.Application.Info.DirectoryPath & "\nssm.exe" _
                         , "remove VALRALIXCS confirm")
 
                 Dim bProcEnd As Boolean = False
