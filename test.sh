@@ -14,7 +14,7 @@ for part in Server Client; do
   rm -f "bin/$part/TestResult.xml"
   (cd "bin/$part" && xvfb-run -a -s "-screen 0 1280x1024x24" mono xunit.console.exe ValralixTests.dll -trait "Part=$part" -noshadow -xml TestResult.xml)
   if [ -f "bin/$part/TestResult.xml" ]; then
-    read p f < <(python3 -c "import xml.etree.ElementTree as E,sys; a=E.parse(sys.argv[1]).getroot().findall('assembly'); print(sum(int(x.get('passed')) for x in a), sum(int(x.get('failed'))+int(x.get('errors',0)) for x in a))" "bin/$part/TestResult.xml")
+    read p f < <(python3 -c "import xml.etree.ElementTree as E,sys; a=E.parse(sys.argv[1]).getroot().findall('assembly'); print(sum(int(x.get('passed',0)) for x in a), sum(int(x.get('failed',0))+int(x.get('errors',0)) for x in a))" "bin/$part/TestResult.xml")
   else
     p=0; f=1
   fi
