@@ -18,13 +18,14 @@ Public Class frmNotification
         picIcon.Image = gimgIcon
         lblText.Text = gstrNotificationText
         ' 0: no buttons; 1: Yes/No; 2: Yes/No with No first (warnings); 3: OK
-        btnYes.Visible = (NotificationStyle = 1 OrElse NotificationStyle = 2)
-        btnNo.Visible = btnYes.Visible
+        Dim blnYesNo As Boolean = (NotificationStyle = 1 OrElse NotificationStyle = 2)
+        btnYes.Visible = blnYesNo
+        btnNo.Visible = blnYesNo
         btnOK.Visible = (NotificationStyle = 3)
-        If btnYes.Visible Then
+        If blnYesNo Then
             Me.AcceptButton = If(NotificationStyle = 2, btnNo, btnYes)
             Me.CancelButton = btnNo
-        ElseIf btnOK.Visible Then
+        ElseIf NotificationStyle = 3 Then
             Me.AcceptButton = btnOK
             Me.CancelButton = btnOK
         Else
