@@ -2023,6 +2023,8 @@ L0:
                     Array.ConstrainedCopy(arrEventFromServer, 8, arrDataRow, 0, inDataRowSize)
                     Dim dr As DataRow = fnDeSerializeAndDeCompressDATAROW(arrDataRow, gdtUsers)
                     If Not IsNothing(dr) Then
+                        ' the echo of a user change is what frmSistemParameters' delete-all-fingers loop waits for
+                        frmSistemParameters.intUserEditedRedBr = CInt(dr("RedBr"))
                         Dim intX As Integer
                         Dim rowX As DataRow = gdtUsers.Rows.Find(CInt(dr("RedBr")))
                         If Not IsNothing(rowX) Then
