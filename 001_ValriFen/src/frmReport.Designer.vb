@@ -1,0 +1,46 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmReport
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.crvReport = New CrystalDecisions.Windows.Forms.CrystalReportViewer()
+        Me.SuspendLayout()
+        '
+        'crvReport
+        '
+        Me.crvReport.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.crvReport.Location = New System.Drawing.Point(0, 0)
+        Me.crvReport.Name = "crvReport"
+        Me.crvReport.Size = New System.Drawing.Size(900, 600)
+        Me.crvReport.TabIndex = 0
+        '
+        'frmReport
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(900, 600)
+        Me.Controls.Add(Me.crvReport)
+        Me.Name = "frmReport"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Report"
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents crvReport As CrystalDecisions.Windows.Forms.CrystalReportViewer
+End Class
