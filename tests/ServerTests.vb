@@ -119,6 +119,25 @@ Public Class ServerTests
         End Using
     End Sub
 
+    ' Access inserts return no row: callers look the new row up by name right after the update and read its RedBr
+    <Fact>
+    Public Sub NewRowGetsTheRedBrTheDatabaseGave()
+        Dim strCopy As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        IO.File.Copy(Srv.gstrDatabasePath & "BMSistem.accdb", strCopy)
+        Dim strConnection As String = Srv.gaccConnection.ConnectionString
+        Try
+            Srv.gaccConnection.ConnectionString = strConnection.Replace(Srv.gstrDatabasePath & "BMSistem.accdb", strCopy)
+            Srv.subSetdaAccessLevels()
+            Dim intMax As Integer = Srv.gdtAL.Compute("MAX(RedBr)", "")
+            Srv.gdtAL.Rows.Add(0, "New level", "")
+            Srv.subDatabaseUpdate(Srv.gdtAL, Srv.gaccdaAccessLevels, Srv.gsqldaAccessLevels)
+            Assert.Equal(intMax + 1, CInt(Srv.gdtAL.Select("Name = 'New level'").Single()("RedBr")))
+        Finally
+            Srv.gaccConnection.ConnectionString = strConnection
+            IO.File.Delete(strCopy)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub WrongPasswordIsRefused()
         Using client As New TcpClient
