@@ -49,7 +49,7 @@ Namespace Global.System.ServiceProcess
                     If Process.GetProcessById(CInt(File.ReadAllText(fnFile(".pid")))).HasExited = False Then
                         Return If(File.Exists(fnFile(".stop")), ServiceControllerStatus.StopPending, ServiceControllerStatus.Running)
                     End If
-                Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is ArgumentException OrElse TypeOf ex Is FormatException
+                Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is ArgumentException OrElse TypeOf ex Is InvalidCastException
                 End Try
                 Return ServiceControllerStatus.Stopped
             End Get
