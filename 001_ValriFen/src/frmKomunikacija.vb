@@ -2113,6 +2113,8 @@ L0:
                         End If
 
                         drX.Delete()
+                        ' a deleted row is counted until AcceptChanges
+                        gdtUsers.AcceptChanges()
                         frmUsers.Text = My.Resources.UsersTitle & frmUsers.dgvUsers.Rows.Count.ToString & " / " & gdtUsers.Rows.Count.ToString
                     End If
 

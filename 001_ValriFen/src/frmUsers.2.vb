@@ -3,7 +3,13 @@ Imports Suprema
 Partial Public Class frmUsers
     Inherits System.Windows.Forms.Form
 
-    Private Sub frmUsers_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Public Sub New()
+        InitializeComponent()
+        subResourcesInitialization(Me, 0, Me.Name)
+        subResourcesInitialization(components, 7, Me.Name)
+    End Sub
+
+    Private Sub frmUsers_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Try
             Shutdown()
         Catch ex As Exception
@@ -11,7 +17,7 @@ Partial Public Class frmUsers
         End Try
     End Sub
 
-    Private Sub frmUsers_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub frmUsers_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' A failing statement is skipped and the next one runs, so an uninit error cannot stop the
         ' form from closing.
         On Error Resume Next
@@ -27,7 +33,7 @@ Partial Public Class frmUsers
         End If
     End Sub
 
-    Private Sub frmUsers_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmUsers_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Any failing step is skipped and loading goes on, so the remaining lists and controls are
         ' still filled.
         On Error Resume Next
@@ -50,6 +56,7 @@ Partial Public Class frmUsers
         frmMain.tvUsers.Enabled = False
 
         btnNew.Text = My.Resources.NewUser
+        btnChange.Text = My.Resources.Edit
 
         ' The "KeyLenght" row must exist and Value1 must convert to Integer; otherwise First or
         ' CType throws.
@@ -176,6 +183,7 @@ Partial Public Class frmUsers
 
         ' The filter is reset before the users are loaded, so the grid starts unfiltered.
         subResetUsersFilter()
+        rowShadow = gdtUsers.NewRow
 
         subLoadUsers()
 
@@ -183,6 +191,8 @@ Partial Public Class frmUsers
 
         ' The title shows visible rows over all users, for example "… 12 / 40".
         Me.Text = My.Resources.UsersTitle & dgvUsers.Rows.Count.ToString & " / " & gdtUsers.Rows.Count.ToString
+        blnFormLoaded = True
+        dgvUsers_CellEnter(Nothing, Nothing)
 
     End Sub
 

@@ -76,7 +76,7 @@ Partial Public Class frmUsers
     ''' first becomes about 222 x 148 when fitted to the height. The width is still too large, so it
     ''' is refitted to the width, which gives 124 x 83.
     ''' </summary>
-    Private Sub subInsertImageToUser(ByVal bm As Image)
+    Friend Sub subInsertImageToUser(ByVal bm As Image)
         Try
             Dim wLock As Double
             Dim hLock As Double

@@ -105,8 +105,8 @@ Partial Public Class frmUsers
     ''' Jagged array: each entry is a separate byte array of its own length and stays Nothing until
     ''' assigned.
     ''' </summary>
-    Friend arrFingers()() As Byte
-    Friend arrFingersQuality() As Byte
+    Friend arrFingers(9)() As Byte
+    Friend arrFingersQuality(9) As Byte
 
     ''' <summary>
     ''' A plain IntPtr has no release logic, so whatever it refers to must be freed explicitly.

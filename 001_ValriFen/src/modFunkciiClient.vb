@@ -138,7 +138,8 @@ Partial Module modFunkciiClient
         Next
     End Sub
 
-    '=== Users window list (frmUsers.dgvUsers: one Name column, the row Tag holds RedBr) and its filter
+    '=== Users window list (frmUsers.dgvUsers: one Name column, the row Tag holds RedBr; the two search boxes hold
+    '    the names and IDs shown) and its filter
     Friend Sub subResetUsersFilter()
         stUsersFilter = New stUsersFilterValues With {.strAccessLevelName = "", .strDepartmentName = "", .strUserName = "",
                                                       .dateValidStartDate = Today, .dateValidityEndDate = Today}
@@ -153,10 +154,14 @@ Partial Module modFunkciiClient
             If .blnValidityStartFilter Then listFilter.Add("Start " & If(.blnValidityStartAfter, ">=", "<=") & " #" & .dateValidStartDate.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#")
             If .blnValidityEndFilter Then listFilter.Add("Stop " & If(.blnValidityEndAfter, ">=", "<=") & " #" & .dateValidityEndDate.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#")
         End With
-        With frmUsers.dgvUsers
-            .Rows.Clear()
+        With frmUsers
+            .dgvUsers.Rows.Clear()
+            .cboxSearch.Items.Clear()
+            .cboxSearchByID.Items.Clear()
             For Each dr As DataRow In gdtUsers.Select(String.Join(" AND ", listFilter), "Name")
-                .Rows(.Rows.Add(dr("Name").ToString)).Tag = dr("RedBr")
+                .dgvUsers.Rows(.dgvUsers.Rows.Add(dr("Name").ToString)).Tag = dr("RedBr")
+                .cboxSearch.Items.Add(dr("Name").ToString)
+                .cboxSearchByID.Items.Add(dr("ID").ToString)
             Next
         End With
     End Sub

@@ -1633,6 +1633,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property UserNameExists() As String
+            Get
+                Return ResourceManager.GetString("UserNameExists", resourceCulture)
+            End Get
+        End Property
+
         Friend ReadOnly Property UsersTitle() As String
             Get
                 Return ResourceManager.GetString("UsersTitle", resourceCulture)
