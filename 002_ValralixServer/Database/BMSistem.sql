@@ -26,6 +26,8 @@ INSERT INTO Sistem (Parameter, Value1) VALUES ('DBType', 'Access');
 INSERT INTO Sistem (Parameter, Value1) VALUES ('PROSVersion', 'PROS');
 INSERT INTO Sistem (Parameter, Value1) VALUES ('KeyLenght', '4');
 INSERT INTO Sistem (Parameter, Value1) VALUES ('DefaultNetworkOnly', 'True');
+-- where the portal search sends its "AYT??" (absent: 255.255.255.255); runs here stay on 127.0.0.1
+INSERT INTO Sistem (Parameter, Value1) VALUES ('BroadcastAddress', '127.0.0.1');
 INSERT INTO Sistem (Parameter, Value1) VALUES ('CardType', '1');
 INSERT INTO Sistem (Parameter, Value1) VALUES ('FOC_MODE', 'False');
 INSERT INTO Sistem (Parameter, Value1) VALUES ('MifareConversion', 'True');

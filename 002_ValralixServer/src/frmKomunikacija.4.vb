@@ -232,7 +232,7 @@ Partial Public Class frmKomunikacija
             dtSearch.Columns.Add("Delay", GetType(String))
             dtSearch.Columns.Add("LocalIP", GetType(String))
             If CBool(modDatabase.gdtSistem.Select("Parameter = 'DefaultNetworkOnly'").First()("Value1")) Then
-                Dim ipBroadcast As IPAddress = IPAddress.Parse("255.255.255.255")
+                Dim ipBroadcast As IPAddress = IPAddress.Parse(If(modDatabase.gdtSistem.Select("Parameter = 'BroadcastAddress'").FirstOrDefault()?("Value1").ToString(), "255.255.255.255"))
                 Dim epBroadcast As New IPEndPoint(ipBroadcast, 8000)
                 Dim ipAny As IPAddress = IPAddress.Any
                 Dim epAny As New IPEndPoint(ipAny, 8000)
@@ -289,7 +289,7 @@ Partial Public Class frmKomunikacija
                 If lstLocalAddr.Count > 0 Then
                     For j As Integer = 0 To lstLocalAddr.Count - 1
                         Dim epLocal As New IPEndPoint(CLng(lstLocalAddr(j)) And &HFFFFFFFFL, 0)
-                        Dim ipBroadcast As IPAddress = IPAddress.Parse("255.255.255.255")
+                        Dim ipBroadcast As IPAddress = IPAddress.Parse(If(modDatabase.gdtSistem.Select("Parameter = 'BroadcastAddress'").FirstOrDefault()?("Value1").ToString(), "255.255.255.255"))
                         Dim epBroadcast As New IPEndPoint(ipBroadcast, 8000)
                         Dim ipAny As IPAddress = IPAddress.Any
                         Dim epAny As New IPEndPoint(ipAny, 8000)

@@ -49,23 +49,31 @@ Module modPortal
             End If
         Next
         If listPortals.Count = 0 Then
-            Console.WriteLine("usage: Portal.exe PORT SERIAL:TYPE [SERIAL:TYPE ...] [PORT ...]")
+            subLog("usage: Portal.exe PORT SERIAL:TYPE [SERIAL:TYPE ...] [PORT ...]")
             Return
         End If
         For Each p As clsPortal In listPortals
             Dim listener As New TcpListener(IPAddress.Loopback, p.Port)
             listener.Start()
-            Console.WriteLine("portal on 127.0.0.1:" & p.Port & ", readers " & String.Join(" ", p.Readers.Select(Function(r) fnBytesArrayToSerial(r.Address(0), r.Address(1), r.Address(2)) & ":" & r.PCode)))
+            subLog("portal on 127.0.0.1:" & p.Port & ", readers " & String.Join(" ", p.Readers.Select(Function(r) fnBytesArrayToSerial(r.Address(0), r.Address(1), r.Address(2)) & ":" & r.PCode)))
             Dim t As New Thread(Sub() subAccept(p, listener)) With {.IsBackground = True}
             t.Start()
         Next
         subSetup()
     End Sub
 
+    'the output is only a log: a closed output stream does not stop the portals
+    Private Sub subLog(ByVal strLine As String)
+        Try
+            Console.WriteLine(strLine)
+        Catch ex As Exception
+        End Try
+    End Sub
+
     Private Sub subAccept(ByVal p As clsPortal, ByVal listener As TcpListener)
         Do
             Dim client As TcpClient = listener.AcceptTcpClient()
-            Console.WriteLine(p.Port & ": server connected")
+            subLog(p.Port & ": server connected")
             Dim t As New Thread(Sub() subConnection(p, client)) With {.IsBackground = True}
             t.Start()
         Loop
@@ -96,7 +104,7 @@ Module modPortal
         Catch ex As Exception
         End Try
         client.Close()
-        Console.WriteLine(p.Port & ": server disconnected")
+        subLog(p.Port & ": server disconnected")
     End Sub
 
     Private Sub subTakeFrames(ByVal p As clsPortal, ByVal listIn As List(Of Byte), ByVal stream As NetworkStream, ByVal listPush As List(Of KeyValuePair(Of Date, Byte())))
@@ -126,12 +134,11 @@ Module modPortal
     End Sub
 
     'index of the closing 10: where the length field says, else the first 10 after a valid CRC
-    '(the biometry login frame carries more data than its length field says)
+    '(the biometry login and Wiegand frames carry more or less data than their length fields say)
     Private Function fnFrameEnd(ByVal listIn As List(Of Byte)) As Integer
         If listIn.Count < 9 Then Return -1
         Dim k As Integer = 8 + listIn(4) + listIn(5) * 256
-        If k >= listIn.Count Then Return -1
-        If listIn(k) = 10 AndAlso fnCheck_CRC_List_Reader(listIn.GetRange(1, k - 1)) Then Return k
+        If k < listIn.Count AndAlso listIn(k) = 10 AndAlso fnCheck_CRC_List_Reader(listIn.GetRange(1, k - 1)) Then Return k
         For k = 8 To listIn.Count - 1
             If listIn(k) = 10 AndAlso fnCheck_CRC_List_Reader(listIn.GetRange(1, k - 1)) Then Return k
         Next
@@ -157,7 +164,7 @@ Module modPortal
         Dim arrAddress() As Byte = listFrame.GetRange(1, 3).ToArray
         Dim d As List(Of Byte) = listFrame.GetRange(6, listFrame.Count - 9)
         If d.Count = 0 Then Return Nothing
-        Console.WriteLine(p.Port & ": " & fnBytesArrayToSerial(arrAddress(0), arrAddress(1), arrAddress(2)) & " command " & d(0))
+        subLog(p.Port & ": " & fnBytesArrayToSerial(arrAddress(0), arrAddress(1), arrAddress(2)) & " command " & d(0))
         If arrAddress.SequenceEqual({CByte(21), CByte(65), CByte(128)}) Then Return Nothing 'beacon
         If arrAddress.SequenceEqual({CByte(0), CByte(242), CByte(242)}) Then
             'device search: every reader's version frame
@@ -290,7 +297,7 @@ Module modPortal
         Try
             udp = New UdpClient(New IPEndPoint(IPAddress.Loopback, 8000))
         Catch ex As Exception
-            Console.WriteLine("setup port 8000 in use: no setup protocol")
+            subLog("setup port 8000 in use: no setup protocol")
             Thread.Sleep(Timeout.Infinite)
             Return
         End Try
@@ -317,7 +324,7 @@ Module modPortal
                     arrOut = Text.Encoding.ASCII.GetBytes("WRITE!")
                 End If
             End If
-            Console.WriteLine("setup: " & strIn.Substring(0, Math.Min(5, strIn.Length)) & If(arrOut Is Nothing, " (no answer)", ""))
+            subLog("setup: " & strIn.Substring(0, Math.Min(5, strIn.Length)) & If(arrOut Is Nothing, " (no answer)", ""))
             If arrOut IsNot Nothing Then udp.Send(arrOut, arrOut.Length, ep)
         Loop
     End Sub
