@@ -347,6 +347,7 @@ Partial Public Class ServerTests
     <Fact>
     Public Sub PortalSearchFindsThePortal()
         subAsClient(Sub(s, k)
+                        Assert.Equal("127.0.0.1", Srv.gdtSistem.Select("Parameter = 'BroadcastAddress'").Single()("Value1"))
                         subSend(s, {1, 45}, k)
                         Dim arr() As Byte = fnReply(s, k, {1, 45})
                         Dim dt As DataTable = Srv.fnDeSerializeAndDeCompressDATATABLE(arr.Skip(10).Take(BitConverter.ToInt32(arr, 6)).ToArray)
