@@ -39,18 +39,19 @@ Public Class ServerSetupDatabaseTests
 
     <Fact>
     Public Sub AdminLogsInOnlyWithHisPassword()
+        Dim lstOpenBefore As List(Of ServerSetup.frmServerSetup) = Application.OpenForms.OfType(Of ServerSetup.frmServerSetup).ToList
         Dim frm As New ServerSetup.frmLogin
         frm.Show()
         Assert.Equal("Admin", frm.listOperator.Text)
         frm.txtPassword.Text = "wrong"
         frm.OK1.PerformClick()
         Assert.False(frm.IsDisposed)
-        Assert.Empty(Application.OpenForms.OfType(Of ServerSetup.frmServerSetup))
+        Assert.Empty(Application.OpenForms.OfType(Of ServerSetup.frmServerSetup).Except(lstOpenBefore))
 
         frm.txtPassword.Text = "admin"
         frm.OK1.PerformClick()
         Assert.True(frm.IsDisposed)
-        Dim frmSetup As ServerSetup.frmServerSetup = Application.OpenForms.OfType(Of ServerSetup.frmServerSetup).Single
+        Dim frmSetup As ServerSetup.frmServerSetup = Application.OpenForms.OfType(Of ServerSetup.frmServerSetup).Except(lstOpenBefore).Single
         Assert.Equal("64321", frmSetup.txtServerPort.Text)
         Assert.Equal("64322", frmSetup.txtServerPortLD.Text)
         frmSetup.Close()
