@@ -45,10 +45,12 @@ Namespace Global.System.Data.OleDb
         End Function
 
         Protected Overrides Function ExecuteDbDataReader(behavior As CommandBehavior) As DbDataReader
+            If DirectCast(DbConnection, OleDbConnection).Excel IsNot Nothing Then Return DirectCast(DbConnection, OleDbConnection).Excel.Read(CommandText, colParameters)
             Return SqliteStatement().ExecuteReader(behavior)
         End Function
 
         Public Overrides Function ExecuteNonQuery() As Integer
+            If DirectCast(DbConnection, OleDbConnection).Excel IsNot Nothing Then Return DirectCast(DbConnection, OleDbConnection).Excel.Insert(CommandText, colParameters)
             Using cmd As SqliteCommand = SqliteStatement()
                 Return cmd.ExecuteNonQuery()
             End Using

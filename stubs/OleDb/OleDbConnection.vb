@@ -10,6 +10,8 @@ Namespace Global.System.Data.OleDb
         Inherits DbConnection
 
         Friend ReadOnly Sqlite As New SqliteConnection
+        ' the open workbook of an Excel data source (OleDbExcel.vb; client only)
+        Friend Excel As Object
 
         Shared Sub New()
             SqliteFunction.RegisterFunction(GetType(AccessFormat))
@@ -30,6 +32,9 @@ Namespace Global.System.Data.OleDb
         Public Overrides Sub Open()
             Dim builder As New DbConnectionStringBuilder With {.ConnectionString = ConnectionString}
             If builder.ContainsKey("Extended Properties") AndAlso builder("Extended Properties").ToString.StartsWith("Excel") Then
+#If CLIENT Then
+                Excel = New ExcelWorkbook(builder("Data Source").ToString) : Exit Sub
+#End If
                 Throw New NotSupportedException("Excel data sources are not served by this stand-in.")
             End If
             Sqlite.ConnectionString = "Data Source=" & builder("Data Source").ToString.Replace("\"c, IO.Path.DirectorySeparatorChar) & ";FailIfMissing=True"
@@ -37,11 +42,13 @@ Namespace Global.System.Data.OleDb
         End Sub
 
         Public Overrides Sub Close()
+            If Excel IsNot Nothing Then Excel.Save() : Excel = Nothing
             Sqlite.Close()
         End Sub
 
         Public Overrides ReadOnly Property State As ConnectionState
             Get
+                If Excel IsNot Nothing Then Return ConnectionState.Open
                 Return Sqlite.State
             End Get
         End Property
