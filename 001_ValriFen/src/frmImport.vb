@@ -314,7 +314,7 @@ Public Class frmImport
                 btnImport.Enabled = True
 
             Case stState.Import_STARTED
-                btnImport.Text = My.Resources.frmUsers_btnCancel_Text
+                btnImport.Text = My.Resources.frmLogin_btnCancel_Text
                 btnCheckData.Enabled = False
 
             Case stState.Import_FINISHED
