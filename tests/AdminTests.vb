@@ -55,21 +55,6 @@ Public Class AdminTests
         Return Clt.gdtUsers.Select("Name = '" & strName & "'").Single
     End Function
 
-    ' answers the next intCount notices in turn with res
-    Private Sub subAnswerNotices(ByVal res As DialogResult, ByVal intCount As Integer)
-        Dim setAnswered As New HashSet(Of Form)
-        Dim tmr As New Timer With {.Interval = 100}
-        AddHandler tmr.Tick, Sub()
-                                 Dim frm As Clt.frmNotification = Application.OpenForms.OfType(Of Clt.frmNotification).FirstOrDefault(Function(f) f.Visible AndAlso Not setAnswered.Contains(f))
-                                 If IsNothing(frm) Then Exit Sub
-                                 setAnswered.Add(frm)
-                                 listNotices.Add(frm.lblText.Text)
-                                 If res = DialogResult.Yes Then frm.btnYes.PerformClick() Else frm.btnOK.PerformClick()
-                                 If setAnswered.Count = intCount Then tmr.Stop()
-                             End Sub
-        tmr.Start()
-    End Sub
-
     ' a file dialog of Mono (a form with the dialog's title) answered with a file name
     Private Sub subAnswerFileDialog(ByVal strTitle As String, ByVal strFile As String)
         Dim tmr As New Timer With {.Interval = 200}
@@ -97,8 +82,9 @@ Public Class AdminTests
         srv.prc = Process.Start(psi)
         Assert.True(fnWaitFor(Function()
                                   Try
-                                      Using c As New Net.Sockets.TcpClient("127.0.0.1", srv.intPort)
-                                          Return True
+                                      ' the port listens before the server takes connections up; it closes one that sends no login
+                                      Using c As New Net.Sockets.TcpClient("127.0.0.1", srv.intPort) With {.ReceiveTimeout = 60000}
+                                          Return c.GetStream.Read(New Byte(0) {}, 0, 1) = 0
                                       End Using
                                   Catch
                                       Return False
@@ -256,12 +242,13 @@ Public Class AdminTests
         Assert.Equal("2", Clt.gdtSistem.Select("Parameter = 'CardType'").Single()("Value1"))
     End Sub
 
-    <Fact(Skip:="passed before 8325731; now, with a user in gdtUsers, answering q101 brings no next step: open")>
+    <Fact>
     Public Sub DeleteAllFingerprintsOfAllUsers()
         fnAddUser("Finger A", 1, 1, 2001)
         fnAddUser("Finger B", 1, 1, 2002)
         frmM.tsmiSystem_Parameters.PerformClick()
-        subAnswerNotices(DialogResult.Yes, 2)
+        subAnswerNotice(DialogResult.Yes)
+        subAnswerNotice(DialogResult.Yes)
         fnForm(Of Clt.frmSistemParameters).btnDeleteAllFingers.PerformClick()
         Assert.Equal(0L, fnDb("SELECT COUNT(*) FROM Users WHERE Q0 > 0"))
         Assert.Equal(0, Clt.gdtUsers.Select("Q0 > 0").Length)
@@ -311,7 +298,7 @@ Public Class AdminTests
         Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = '" & CStr(Clt.gdtAL.Rows.Find(1)("Name")) & "'"))
     End Sub
 
-    <Fact(Skip:="passed before 8325731; now, with a user in gdtUsers, answering q101 brings no next step: open")>
+    <Fact>
     Public Sub AccessLevelsOneAndTwoAndLevelsInUseAreNotDeleted()
         Assert.DoesNotContain(frmM.tvUsers.Nodes("AccessLevel").Nodes.Cast(Of TreeNode), Function(n) n.Name = "1" OrElse n.Name = "2")
         frmM.tsmiAccessLevelAddAL.PerformClick()
@@ -320,14 +307,14 @@ Public Class AdminTests
         Assert.True(fnWaitFor(Function() fnNode("AccessLevel", "Day") IsNot Nothing))
         fnAddUser("Day user", CInt(fnNode("AccessLevel", "Day").Name), 1, 3001)
         frmM.tvUsers.SelectedNode = fnNode("AccessLevel", "Day")
-        subAnswerNotices(DialogResult.Yes, 2)
+        subAnswerNotice(DialogResult.Yes)
         frmM.tsmiALDelete.PerformClick()
-        Assert.True(fnWaitFor(Function() listNotices.Count = 2))
-        Assert.Equal(Clt.My.Resources.UsersInAL, listNotices.Last)
+        Assert.True(fnWaitFor(Function() Application.OpenForms.OfType(Of Clt.frmNotification).Any(Function(f) f.lblText.Text = Clt.My.Resources.UsersInAL)))
+        Assert.Equal(Clt.My.Resources.q101, listNotices.Single)
         Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'Day'"))
     End Sub
 
-    <Fact(Skip:="passed before 8325731; now, with a user in gdtUsers, answering q101 brings no next step: open")>
+    <Fact>
     Public Sub DepartmentOneAndDepartmentsWithUsersAreNotDeleted()
         frmM.tvUsers.SelectedNode = frmM.tvUsers.Nodes("Departments").Nodes("1")
         frmM.tsmiDepartment_Delete.PerformClick()
@@ -339,10 +326,10 @@ Public Class AdminTests
         Assert.True(fnWaitFor(Function() fnNode("Departments", "Workshop") IsNot Nothing))
         fnAddUser("Workshop user", 1, CInt(fnNode("Departments", "Workshop").Name), 4001)
         frmM.tvUsers.SelectedNode = fnNode("Departments", "Workshop")
-        subAnswerNotices(DialogResult.Yes, 2)
+        subAnswerNotice(DialogResult.Yes)
         frmM.tsmiDepartment_Delete.PerformClick()
-        Assert.True(fnWaitFor(Function() listNotices.Count = 2))
-        Assert.Equal(Clt.My.Resources.UsersInDepartment, listNotices.Last)
+        Assert.True(fnWaitFor(Function() Application.OpenForms.OfType(Of Clt.frmNotification).Any(Function(f) f.lblText.Text = Clt.My.Resources.UsersInDepartment)))
+        Assert.Equal(Clt.My.Resources.q101, listNotices.Single)
         Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM Department WHERE RedBr = 1"))
         Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Workshop'"))
     End Sub
