@@ -428,6 +428,17 @@ Public Class ClientServerTests
     End Sub
 
     <Fact>
+    Public Sub StatusBarShowsConnectedClientsAndPendingUpdates()
+        subWriteServer("Test", srv.intPort, "admin", True)
+        Dim frm As Clt.frmMain = fnStartClient()
+        ' the server's beacon (every 5 s) carries both counts
+        Assert.True(fnWaitFor(Function() frm.tssConnectedClients.Text.StartsWith(Clt.My.Resources.frmMain_tssConnectedClients_Text & " "), 15))
+        Assert.True(CInt(frm.tssConnectedClients.Text.Split(" "c).Last) >= 1)
+        Assert.Equal(Clt.My.Resources.frmMain_tssPendingUpdates_Text & " 0", frm.tssPendingUpdates.Text)
+        Assert.Equal(Drawing.Color.Transparent, frm.tssPendingUpdates.BackColor)
+    End Sub
+
+    <Fact>
     Public Sub ExitLogsOutAndCloses()
         subWriteServer("Test", srv.intPort, "admin", True)
         Dim frm As Clt.frmMain = fnStartClient()
