@@ -1,6 +1,6 @@
 Imports Clt = ValriFen
 
-' The users window (frmUsers) against the server process: add, change, delete, refusals, find, filter, photo.
+' The users window (frmUsers) against the server process: add, change, delete, refusals, find, filter, photo, fingers.
 <Trait("Part", "Client")>
 Public Class UsersTests
     Inherits ClientSession
@@ -261,6 +261,112 @@ Public Class UsersTests
         Assert.Null(frmU.picFoto.Image)
         frmU.btnChange.PerformClick()
         Assert.True(fnWaitFor(Function() 0L.Equals(fnDb("SELECT length(Foto) FROM Users WHERE Name = 'Nikola Foto'"))))
+    End Sub
+
+    ' Answers the next file dialog (Mono's own form) with this path, typed into its name box and confirmed.
+    Private Sub subAnswerFileDialog(ByVal strFile As String)
+        Dim tmr As New Timer With {.Interval = 300}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Modal AndAlso Not TypeOf f Is Clt.frmNotification)
+                                 If IsNothing(frm) Then Exit Sub
+                                 tmr.Stop()
+                                 Dim listAll As New List(Of Control)
+                                 Dim subAdd As Action(Of Control) = Sub(c)
+                                                                        listAll.Add(c)
+                                                                        For Each cc As Control In c.Controls : subAdd(cc) : Next
+                                                                    End Sub
+                                 subAdd(frm)
+                                 listAll.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
+                                 listAll.OfType(Of Button).First(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+                             End Sub
+        tmr.Start()
+    End Sub
+
+    ' Set photo from a file (scaled to fit 124 x 148), stored with the user
+    <Fact>
+    Public Sub PhotoFromAFileIsScaledAndSaved()
+        Dim strFile As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".png")
+        Using bm As New Drawing.Bitmap(300, 200)
+            bm.Save(strFile, Drawing.Imaging.ImageFormat.Png)
+        End Using
+        Try
+            Assert.True(fnAddUser("Petar Foto", "5015"))
+            subSelect("Petar Foto")
+            frmU.btnChange.PerformClick()
+            subAnswerFileDialog(strFile)
+            frmU.btnSetFoto.PerformClick()
+            Assert.Equal(New Drawing.Size(124, 83), frmU.picFoto.Image.Size)
+            frmU.btnChange.PerformClick()
+            Assert.True(fnWaitFor(Function() CLng(If(fnDb("SELECT length(Foto) FROM Users WHERE Name = 'Petar Foto'"), 0L)) > 0))
+        Finally
+            IO.File.Delete(strFile)
+        End Try
+    End Sub
+
+    ' The photo's menu: copy and save to a file (JPEG)
+    <Fact>
+    Public Sub PhotoCopyAndSaveToFile()
+        Dim strFile As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".jpg")
+        Assert.True(fnAddUser("Vera Foto", "5016"))
+        subSelect("Vera Foto")
+        frmU.btnChange.PerformClick()
+        frmU.subInsertImageToUser(New Drawing.Bitmap(100, 60))
+        frmU.tsmiCopyImage.PerformClick()
+        ' (paste is not tried: Mono's X11 clipboard gives no image back to GetImage)
+        Assert.True(Clipboard.ContainsImage)
+        Try
+            subAnswerFileDialog(strFile)
+            frmU.tsmiSaveImageToFile.PerformClick()
+            Using img As Drawing.Image = Drawing.Image.FromFile(strFile)
+                Assert.Equal(Drawing.Imaging.ImageFormat.Jpeg, img.RawFormat)
+                Assert.Equal(New Drawing.Size(100, 60), img.Size)
+            End Using
+        Finally
+            IO.File.Delete(strFile)
+        End Try
+    End Sub
+
+    ' a user saved with fingers 2 and 5 (quality 60 and 50), selected again and in edit
+    Private Sub subUserWithFingersInEdit(ByVal strName As String, ByVal strID As String)
+        Assert.True(fnAddUser(strName & " 2", strID & "2"))
+        Assert.True(fnAddUser(strName, strID))
+        subSelect(strName)
+        frmU.btnChange.PerformClick()
+        frmU.arrFingersQuality(2) = 60 : frmU.arrFingers(2) = Enumerable.Repeat(CByte(7), 384).ToArray
+        frmU.arrFingersQuality(5) = 50 : frmU.arrFingers(5) = Enumerable.Repeat(CByte(8), 384).ToArray
+        frmU.btnChange.PerformClick()
+        Assert.True(fnWaitFor(Function() CInt(fnDb("SELECT Q2 FROM Users WHERE Name = '" & strName & "'")) = 60))
+        Assert.True(fnWaitFor(Function() CInt(Clt.gdtUsers.Select("Name = '" & strName & "'").Single()("Q5")) = 50))
+        subSelect(strName & " 2")
+        subSelect(strName)
+        frmU.btnChange.PerformClick()
+        Assert.Equal("FingerON", frmU.lblF2.ImageKey)
+    End Sub
+
+    ' the finger menu acts on the finger label the mouse last entered
+    Private Sub subPointAtFinger(ByVal lbl As Label)
+        GetType(Control).GetMethod("OnMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lbl, {EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub DeleteAFingerIsSaved()
+        subUserWithFingersInEdit("Finger One", "5017")
+        subPointAtFinger(frmU.lblF2)
+        frmU.tsmiDelete.PerformClick()
+        Assert.Equal("FingerOFF", frmU.lblF2.ImageKey)
+        frmU.btnChange.PerformClick()
+        Assert.True(fnWaitFor(Function() CInt(fnDb("SELECT Q2 FROM Users WHERE Name = 'Finger One'")) = 0))
+        Assert.Equal(50, CInt(fnDb("SELECT Q5 FROM Users WHERE Name = 'Finger One'")))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteAllFingersIsSaved()
+        subUserWithFingersInEdit("Finger All", "5018")
+        frmU.tsmiDelete_All.PerformClick()
+        Assert.Equal("FingerOFF", frmU.lblF5.ImageKey)
+        frmU.btnChange.PerformClick()
+        Assert.True(fnWaitFor(Function() CInt(fnDb("SELECT Q5 FROM Users WHERE Name = 'Finger All'")) = 0))
+        Assert.Equal(0, CInt(fnDb("SELECT Q2 FROM Users WHERE Name = 'Finger All'")))
     End Sub
 
 End Class
