@@ -2476,7 +2476,7 @@ L0:
                         Dim intDeviceID As Integer = 0
                         Dim intPendingUpdatesXCnt As Integer = BitConverter.ToInt32(arrEventFromServer, 6)
 
-                        Dim intDevicesCnt As Integer = BitConverter.ToInt32(arrEventFromServer, 10)
+                        Dim intDevicesCnt As Integer = BitConverter.ToInt32(arrEventFromServer, 14)
                         If intDevicesCnt > 0 Then
 
                             frmPU.dgvPendingUpdates.Rows.Add({My.Resources.Reader, ""})
@@ -2484,7 +2484,7 @@ L0:
                             frmPU.dgvPendingUpdates.Rows(intCntX).DefaultCellStyle.BackColor = Color.Yellow
                             frmPU.dgvPendingUpdates.Rows(intCntX).DefaultCellStyle.ForeColor = Color.Black
 
-                            intTotal += 4
+                            intTotal += 18
 
                             intDevicesCnt = intTotal + (4 * intDevicesCnt)
                             Dim drDevice As DataRow
