@@ -41,6 +41,7 @@ Partial Public Class frmUsers
 
         lblTime.Left = 1200
         lblTime.Top = 380
+        Startup()
         outputReportBuffer(0) = 0
 
         ' This expects labels lblF0 to lblF9 somewhere under gbTabBiometry; First throws if one of

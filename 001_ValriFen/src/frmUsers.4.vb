@@ -46,6 +46,10 @@ Partial Public Class frmUsers
     Private Sub Startup()
         Try
             hidUSBCSN = New modHid
+            MyDeviceManagement = New modHIDDeviceManagement
+            ' report ID and 64 bytes; the desk reader is looked for every 3 s until it is found
+            ReDim outputReportBuffer(64)
+            tmrFindHid.Enabled = True
         Catch ex As Exception
 
         End Try

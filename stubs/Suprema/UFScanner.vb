@@ -1,5 +1,7 @@
 ' Stands in for the Suprema fingerprint scanner SDK (Suprema.UFScanner.dll and its scanner): only the members
-' the client calls. Plain: the manager starts and finds no scanner attached.
+' the client calls. One scanner is attached: a capture takes the image of a finger (a ridge pattern of its own
+' direction and spacing), and Extract makes a template from that image (first byte &H45, then the mean of each
+' image block) with its size and a quality from the image's contrast.
 Namespace Suprema
 
     Public Enum UFS_STATUS
@@ -24,6 +26,7 @@ Namespace Suprema
         Public Function Init() As UFS_STATUS
             _blnInit = True
             Scanners.Clear()
+            Scanners.Add(New UFScanner)
             Return UFS_STATUS.UFS_OK
         End Function
 
@@ -41,20 +44,38 @@ Namespace Suprema
         Public Property nTemplateType As Integer = 2001
         Public Property DetectCore As Boolean
         Public Property Sensitivity As Integer = 4
-        Private _blnImage As Boolean
+        Private Const W As Integer = 288, H As Integer = 320
+        Private _arrImage() As Byte
+        Private Shared ReadOnly _rnd As New Random
 
         Public Function ClearCaptureImageBuffer() As UFS_STATUS
-            _blnImage = False
+            _arrImage = Nothing
             Return UFS_STATUS.UFS_OK
         End Function
 
         Public Function CaptureSingleImage() As UFS_STATUS
-            Return UFS_STATUS.UFS_ERR_TIMEOUT
+            Dim dblAngle As Double = _rnd.NextDouble * Math.PI, dblPeriod As Double = 3 + _rnd.NextDouble * 3, dblDepth As Double = 30 + _rnd.Next(90)
+            ReDim _arrImage(W * H - 1)
+            For y As Integer = 0 To H - 1
+                For x As Integer = 0 To W - 1
+                    _arrImage(y * W + x) = CByte(128 + dblDepth * Math.Sin((x * Math.Cos(dblAngle) + y * Math.Sin(dblAngle)) / dblPeriod))
+                Next
+            Next
+            Return UFS_STATUS.UFS_OK
         End Function
 
         Public Function Extract(ByVal Template() As Byte, ByRef TemplateSize As Integer, ByRef EnrollQuality As Integer) As UFS_STATUS
-            If Not _blnImage Then Return UFS_STATUS.UFS_ERR_NOT_GOOD_IMAGE
-            Return UFS_STATUS.UFS_ERR_EXTRACTION_FAILED
+            If IsNothing(_arrImage) Then Return UFS_STATUS.UFS_ERR_NOT_GOOD_IMAGE
+            TemplateSize = Math.Min(Me.TemplateSize, Template.Length)
+            Template(0) = &H45
+            Dim intBlock As Integer = _arrImage.Length \ TemplateSize, lngSum As Long
+            For i As Integer = 1 To TemplateSize - 1
+                lngSum = 0
+                For j As Integer = i * intBlock To i * intBlock + intBlock - 1 : lngSum += _arrImage(j) : Next
+                Template(i) = CByte(lngSum \ intBlock)
+            Next
+            EnrollQuality = Math.Min(100, (CInt(_arrImage.Max) - _arrImage.Min) * 100 \ 230)
+            Return UFS_STATUS.UFS_OK
         End Function
     End Class
 
