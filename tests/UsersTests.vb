@@ -344,7 +344,7 @@ Public Class UsersTests
     End Sub
 
     ' the finger menu acts on the finger label the mouse last entered
-    Private Sub subPointAtFinger(ByVal lbl As Label)
+    Friend Shared Sub subPointAtFinger(ByVal lbl As Label)
         GetType(Control).GetMethod("OnMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lbl, {EventArgs.Empty})
     End Sub
 
@@ -367,6 +367,54 @@ Public Class UsersTests
         frmU.btnChange.PerformClick()
         Assert.True(fnWaitFor(Function() CInt(fnDb("SELECT Q5 FROM Users WHERE Name = 'Finger All'")) = 0))
         Assert.Equal(0, CInt(fnDb("SELECT Q2 FROM Users WHERE Name = 'Finger All'")))
+    End Sub
+
+End Class
+
+' Enrolment on a network reader from the users window, through the server and the portal stand-in
+' (PortalServerFixture: reader "Finger 1" on the portal stand-in, "Ghost" on a portal where nothing listens).
+<Trait("Part", "Client")>
+Public Class UsersEnrolmentTests
+    Inherits ClientSession
+    Implements IClassFixture(Of PortalServerFixture)
+
+    Private ReadOnly fx As PortalServerFixture
+    Private ReadOnly frmU As Clt.frmUsers
+
+    Public Sub New(ByVal fixture As PortalServerFixture)
+        fx = fixture
+        subWriteServer("Test", fx.srv.intPort, "admin", True)
+        Dim frmM As Clt.frmMain = fnStartClient()
+        frmU = Clt.My.MyProject.Forms.frmUsers
+        frmU.Show(frmM)
+        Application.DoEvents()
+        frmU.dgvUsers.CurrentCell = frmU.dgvUsers.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "Active").Cells(0)
+        frmU.btnChange.PerformClick()
+    End Sub
+
+    ' the finger of this label enrolled from the reader node with this name
+    Private Sub subEnrol(ByVal strReader As String, ByVal lblFinger As Label)
+        frmU.tvEnroll.SelectedNode = frmU.tvEnroll.Nodes.Cast(Of TreeNode).SelectMany(Function(p) p.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = strReader)
+        UsersTests.subPointAtFinger(lblFinger)
+        frmU.tsmiEnroll.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub EnrolAFingerOnANetworkReader()
+        subEnrol("Finger 1", frmU.lblF3)
+        Assert.True(fnWaitFor(Function() frmU.lblF3.ImageKey = "FingerON", 30))
+        Dim intQuality As Integer = CInt(frmU.lblF3.Text)
+        Assert.InRange(intQuality, 40, 99)
+        Assert.True(fnWaitFor(Function() frmU.btnChange.Visible, 5))
+        frmU.btnChange.PerformClick()
+        Assert.True(fnWaitFor(Function() CInt(Clt.gdtUsers.Select("Name = 'Active'").Single()("Q3")) = intQuality))
+    End Sub
+
+    <Fact>
+    Public Sub EnrolOnAPortalThatDoesNotAnswerShowsItsNotice()
+        subEnrol("Ghost", frmU.lblF4)
+        Assert.True(fnWaitFor(Function() Application.OpenForms.OfType(Of Clt.frmNotification).Any(Function(f) f.lblText.Text = Clt.My.Resources.EnrollFailedTryAgain), 30))
+        Assert.Equal("FingerOFF", frmU.lblF4.ImageKey)
     End Sub
 
 End Class
