@@ -16,15 +16,6 @@ Public Class AdminTests
         frmM = fnStartClient()
     End Sub
 
-    Private Function fnDb(ByVal strSql As String) As Object
-        Using con As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(srv.strCopy, "Database", "BMSistem.accdb"))
-            con.Open()
-            Using cmd As New Mono.Data.Sqlite.SqliteCommand(strSql, con)
-                Return cmd.ExecuteScalar
-            End Using
-        End Using
-    End Function
-
     Private Function fnNode(ByVal strRoot As String, ByVal strText As String) As TreeNode
         Return frmM.tvUsers.Nodes(strRoot).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = strText)
     End Function
@@ -55,25 +46,6 @@ Public Class AdminTests
         Return Clt.gdtUsers.Select("Name = '" & strName & "'").Single
     End Function
 
-    ' a file dialog of Mono (a form with the dialog's title) answered with a file name
-    Private Sub subAnswerFileDialog(ByVal strTitle As String, ByVal strFile As String)
-        Dim tmr As New Timer With {.Interval = 200}
-        AddHandler tmr.Tick, Sub()
-                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = strTitle)
-                                 If IsNothing(frm) Then Exit Sub
-                                 tmr.Stop()
-                                 Dim listAll As New List(Of Control)
-                                 Dim subWalk As Action(Of Control) = Sub(c)
-                                                                         listAll.Add(c)
-                                                                         For Each cc As Control In c.Controls : subWalk(cc) : Next
-                                                                     End Sub
-                                 subWalk(frm)
-                                 If strFile <> "" Then listAll.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
-                                 frm.AcceptButton.PerformClick()
-                             End Sub
-        tmr.Start()
-    End Sub
-
     Private Sub subStartServerAgain()
         ' the service manager starts the server again after it ends
         Assert.True(srv.prc.WaitForExit(20000))
@@ -99,21 +71,21 @@ Public Class AdminTests
         fnForm(Of Clt.frmAccessLevel).btnChange.PerformClick()
         Assert.True(fnWaitFor(Function() fnNode("AccessLevel", "Night") IsNot Nothing))
         Assert.Equal(Clt.My.Resources.ServerMessage_110001 & "Night", fnLastEvent)
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'Night'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'Night'"))
 
         frmM.tvUsers.SelectedNode = fnNode("AccessLevel", "Night")
         frmM.tsmiALProperties.PerformClick()
         fnForm(Of Clt.frmAccessLevel).txtName.Text = "Late"
         fnForm(Of Clt.frmAccessLevel).btnChange.PerformClick()
         Assert.True(fnWaitFor(Function() fnNode("AccessLevel", "Late") IsNot Nothing))
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'Late'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'Late'"))
 
         frmM.tvUsers.SelectedNode = fnNode("AccessLevel", "Late")
         subAnswerNotice(DialogResult.Yes)
         frmM.tsmiALDelete.PerformClick()
         Assert.True(fnWaitFor(Function() fnNode("AccessLevel", "Late") Is Nothing))
         Assert.Equal(Clt.My.Resources.ServerMessage_110003 & "Late", fnLastEvent)
-        Assert.Equal(0L, fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'Late'"))
+        Assert.Equal(0L, srv.fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'Late'"))
     End Sub
 
     <Fact>
@@ -123,7 +95,7 @@ Public Class AdminTests
         fnForm(Of Clt.frmDepartment).txtName.Text = "Sales"
         fnForm(Of Clt.frmDepartment).btnChange.PerformClick()
         Assert.True(fnWaitFor(Function() fnNode("Departments", "Sales") IsNot Nothing))
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Sales'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Sales'"))
 
         frmM.tvUsers.SelectedNode = fnNode("Departments", "Sales")
         frmM.tsmiDepartment_Edit.PerformClick()
@@ -131,14 +103,14 @@ Public Class AdminTests
         fnForm(Of Clt.frmDepartment).txtName.Text = "Marketing"
         fnForm(Of Clt.frmDepartment).btnChange.PerformClick()
         Assert.True(fnWaitFor(Function() fnNode("Departments", "Marketing") IsNot Nothing))
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Marketing'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Marketing'"))
 
         frmM.tvUsers.SelectedNode = fnNode("Departments", "Marketing")
         subAnswerNotice(DialogResult.Yes)
         frmM.tsmiDepartment_Delete.PerformClick()
         Assert.True(fnWaitFor(Function() fnNode("Departments", "Marketing") Is Nothing))
         Assert.Equal(Clt.My.Resources.ServerMessage_120003, CStr(frmM.dgvEvents.Rows(0).Cells(5).Value))
-        Assert.Equal(0L, fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Marketing'"))
+        Assert.Equal(0L, srv.fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Marketing'"))
     End Sub
 
     <Fact>
@@ -149,7 +121,7 @@ Public Class AdminTests
             .btnNew.PerformClick()
         End With
         Assert.True(fnWaitFor(Function() fnNode("Operators", "Guard") IsNot Nothing))
-        Assert.Equal("pw1", fnDb("SELECT Lozinka FROM Operators WHERE Name = 'Guard'"))
+        Assert.Equal("pw1", srv.fnDb("SELECT Lozinka FROM Operators WHERE Name = 'Guard'"))
 
         frmM.tvUsers.SelectedNode = fnNode("Operators", "Guard")
         frmM.tsmiOperatorProperties.PerformClick()
@@ -158,13 +130,13 @@ Public Class AdminTests
             .btnChange.PerformClick()
         End With
         Assert.True(fnWaitFor(Function() fnNode("Operators", "Guard2") IsNot Nothing))
-        Assert.Equal("pw2", fnDb("SELECT Lozinka FROM Operators WHERE Name = 'Guard2'"))
+        Assert.Equal("pw2", srv.fnDb("SELECT Lozinka FROM Operators WHERE Name = 'Guard2'"))
 
         frmM.tvUsers.SelectedNode = fnNode("Operators", "Guard2")
         subAnswerNotice(DialogResult.Yes)
         frmM.tsmiDeleteOperator.PerformClick()
         Assert.True(fnWaitFor(Function() fnNode("Operators", "Guard2") Is Nothing))
-        Assert.Equal(0L, fnDb("SELECT COUNT(*) FROM Operators WHERE Name = 'Guard2'"))
+        Assert.Equal(0L, srv.fnDb("SELECT COUNT(*) FROM Operators WHERE Name = 'Guard2'"))
     End Sub
 
     <Fact>
@@ -176,7 +148,7 @@ Public Class AdminTests
             .btnChange.PerformClick()
         End With
         Assert.True(fnWaitFor(Function() CStr(frmM.dgvEvents.Rows(0).Cells(5).Value) = Clt.My.Resources.ServerMessage_130002))
-        Assert.Equal("new1", fnDb("SELECT Lozinka FROM Operators WHERE RedBr = 1"))
+        Assert.Equal("new1", srv.fnDb("SELECT Lozinka FROM Operators WHERE RedBr = 1"))
         Assert.Equal("new1", Clt.gstrLoginPassword)
         ' back to the password the other tests log in with
         frmM.tsmiChangeOperatorPassword.PerformClick()
@@ -184,7 +156,7 @@ Public Class AdminTests
             .txtPassword.Text = "admin" : .txtPasswordConfirm.Text = "admin"
             .btnChange.PerformClick()
         End With
-        Assert.True(fnWaitFor(Function() CStr(fnDb("SELECT Lozinka FROM Operators WHERE RedBr = 1")) = "admin"))
+        Assert.True(fnWaitFor(Function() CStr(srv.fnDb("SELECT Lozinka FROM Operators WHERE RedBr = 1")) = "admin"))
     End Sub
 
     <Fact>
@@ -223,7 +195,7 @@ Public Class AdminTests
         frm.cboxKey_Lenght.SelectedItem = 4
         frm.btnSave.PerformClick()
         Assert.Equal("Code A,Code B", listNotices.Last)
-        Assert.Equal("6", fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'KeyLenght'"))
+        Assert.Equal("6", srv.fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'KeyLenght'"))
 
         blnAnswerContinue = True
         frm.chkNetworkDefault.Checked = False
@@ -233,11 +205,11 @@ Public Class AdminTests
         frm.btnSave.PerformClick()
         tmr.Stop()
         Assert.True(fnWaitFor(Function() CStr(frmM.dgvEvents.Rows(0).Cells(5).Value) = Clt.My.Resources.ServerMessage_SystemParamChanged AndAlso Clt.gblnFOC_Mode))
-        Assert.Equal("4", fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'KeyLenght'"))
-        Assert.Equal("False", fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'DefaultNetworkOnly'"))
-        Assert.Equal("True", fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'FOC_MODE'"))
-        Assert.Equal("2", fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'CardType'"))
-        Assert.Equal("False", fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'MifareConversion'"))
+        Assert.Equal("4", srv.fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'KeyLenght'"))
+        Assert.Equal("False", srv.fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'DefaultNetworkOnly'"))
+        Assert.Equal("True", srv.fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'FOC_MODE'"))
+        Assert.Equal("2", srv.fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'CardType'"))
+        Assert.Equal("False", srv.fnDb("SELECT Value1 FROM Sistem WHERE Parameter = 'MifareConversion'"))
         Assert.False(Clt.gblnConvertMifare7Bytes)
         Assert.Equal("2", Clt.gdtSistem.Select("Parameter = 'CardType'").Single()("Value1"))
     End Sub
@@ -250,7 +222,7 @@ Public Class AdminTests
         subAnswerNotice(DialogResult.Yes)
         subAnswerNotice(DialogResult.Yes)
         fnForm(Of Clt.frmSistemParameters).btnDeleteAllFingers.PerformClick()
-        Assert.Equal(0L, fnDb("SELECT COUNT(*) FROM Users WHERE Q0 > 0"))
+        Assert.Equal(0L, srv.fnDb("SELECT COUNT(*) FROM Users WHERE Q0 > 0"))
         Assert.Equal(0, Clt.gdtUsers.Select("Q0 > 0").Length)
         Assert.Equal(fnForm(Of Clt.frmSistemParameters).pbDeleteAllFingers.Maximum, fnForm(Of Clt.frmSistemParameters).pbDeleteAllFingers.Value)
     End Sub
@@ -260,7 +232,7 @@ Public Class AdminTests
         Dim strBackupDir As String = fnPath("Backup")
         If IO.Directory.Exists(strBackupDir) Then IO.Directory.Delete(strBackupDir, True)
         subAnswerNotice(DialogResult.Yes)
-        subAnswerFileDialog(frmM.tsmiCreateBackup.Text, "")
+        subAnswerDialog(frmM.tsmiCreateBackup.Text, "")
         frmM.tsmiCreateBackup.PerformClick()
         Assert.True(fnWaitFor(Function() IO.Directory.Exists(strBackupDir) AndAlso IO.Directory.GetFiles(strBackupDir, "*.bmbackup").Any, 30))
         Dim strBackup As String = IO.Directory.GetFiles(strBackupDir, "*.bmbackup").Single
@@ -271,10 +243,10 @@ Public Class AdminTests
         fnForm(Of Clt.frmAccessLevel).btnChange.PerformClick()
         Assert.True(fnWaitFor(Function() fnNode("AccessLevel", "After backup") IsNot Nothing))
 
-        subAnswerFileDialog(frmM.tsmiRestoreBackup.Text, strBackup)
+        subAnswerDialog(frmM.tsmiRestoreBackup.Text, strBackup)
         frmM.tsmiRestoreBackup.PerformClick()
         subStartServerAgain()
-        Assert.Equal(0L, fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'After backup'"))
+        Assert.Equal(0L, srv.fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'After backup'"))
         Assert.False(IO.File.Exists(IO.Path.Combine(srv.strCopy, "Database", "BM_Restore.accdb")))
         IO.Directory.Delete(strBackupDir, True)
     End Sub
@@ -295,7 +267,7 @@ Public Class AdminTests
         fnForm(Of Clt.frmAccessLevel).txtName.Text = CStr(Clt.gdtAL.Rows.Find(1)("Name"))
         fnForm(Of Clt.frmAccessLevel).btnChange.PerformClick()
         Assert.Equal(Clt.My.Resources.Poraka113, fnForm(Of Clt.frmNotification).lblText.Text)
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = '" & CStr(Clt.gdtAL.Rows.Find(1)("Name")) & "'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = '" & CStr(Clt.gdtAL.Rows.Find(1)("Name")) & "'"))
     End Sub
 
     <Fact>
@@ -311,7 +283,7 @@ Public Class AdminTests
         frmM.tsmiALDelete.PerformClick()
         Assert.True(fnWaitFor(Function() Application.OpenForms.OfType(Of Clt.frmNotification).Any(Function(f) f.lblText.Text = Clt.My.Resources.UsersInAL)))
         Assert.Equal(Clt.My.Resources.q101, listNotices.Single)
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'Day'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'Day'"))
     End Sub
 
     <Fact>
@@ -330,8 +302,8 @@ Public Class AdminTests
         frmM.tsmiDepartment_Delete.PerformClick()
         Assert.True(fnWaitFor(Function() Application.OpenForms.OfType(Of Clt.frmNotification).Any(Function(f) f.lblText.Text = Clt.My.Resources.UsersInDepartment)))
         Assert.Equal(Clt.My.Resources.q101, listNotices.Single)
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM Department WHERE RedBr = 1"))
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Workshop'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Department WHERE RedBr = 1"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Workshop'"))
     End Sub
 
     <Fact>
@@ -340,7 +312,7 @@ Public Class AdminTests
         fnForm(Of Clt.frmDepartment).txtName.Text = CStr(Clt.gdtDepartments.Rows.Find(1)("Name"))
         fnForm(Of Clt.frmDepartment).btnChange.PerformClick()
         Assert.True(fnWaitFor(Function() Application.OpenForms.OfType(Of Clt.frmNotification).Any(Function(f) f.lblText.Text = Clt.My.Resources.ResourceManager.GetString("ServerMessage_120252"))))
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM Department"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Department"))
     End Sub
 
     <Fact>
@@ -351,7 +323,7 @@ Public Class AdminTests
             .btnNew.PerformClick()
         End With
         Assert.Equal(Clt.My.Resources.poraka107, fnForm(Of Clt.frmNotification).lblText.Text)
-        Assert.Equal(0L, fnDb("SELECT COUNT(*) FROM Operators WHERE Name = 'Clerk'"))
+        Assert.Equal(0L, srv.fnDb("SELECT COUNT(*) FROM Operators WHERE Name = 'Clerk'"))
     End Sub
 
     <Fact>
@@ -362,7 +334,7 @@ Public Class AdminTests
             .btnNew.PerformClick()
         End With
         Assert.Equal(Clt.My.Resources.Poraka106, fnForm(Of Clt.frmNotification).lblText.Text)
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM Operators WHERE Name = 'Admin'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Operators WHERE Name = 'Admin'"))
     End Sub
 
     <Fact>
@@ -375,7 +347,7 @@ Public Class AdminTests
         Clt.glistMessageForServer.AddRange({130, 3, 1, 0, 0, 0})
         Clt.My.MyProject.Forms.frmKomunikacija.fnSendCommandToServer()
         Assert.True(fnWaitFor(Function() Application.OpenForms.OfType(Of Clt.frmNotification).Any(Function(f) f.lblText.Text = Clt.My.Resources.ResourceManager.GetString("ServerMessage_130249"))))
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM Operators WHERE RedBr = 1"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Operators WHERE RedBr = 1"))
     End Sub
 
     <Fact>
@@ -386,7 +358,7 @@ Public Class AdminTests
             .btnChange.PerformClick()
         End With
         Assert.Equal(Clt.My.Resources.poraka107, fnForm(Of Clt.frmNotification).lblText.Text)
-        Assert.Equal("admin", fnDb("SELECT Lozinka FROM Operators WHERE RedBr = 1"))
+        Assert.Equal("admin", srv.fnDb("SELECT Lozinka FROM Operators WHERE RedBr = 1"))
     End Sub
 
 End Class

@@ -109,6 +109,41 @@ Public Class ClientSession
         Return fnCondition()
     End Function
 
+    Friend Function fnNotice(ByVal strText As String, Optional ByVal intSeconds As Integer = 10) As Boolean
+        Return fnWaitFor(Function() Application.OpenForms.OfType(Of Clt.frmNotification).Any(Function(f) f.lblText.Text = strText), intSeconds)
+    End Function
+
+    ' the users window's finger menu acts on the finger label the mouse last entered
+    Friend Sub subPointAtFinger(ByVal lbl As Label)
+        GetType(Control).GetMethod("OnMouseEnter", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lbl, {EventArgs.Empty})
+    End Sub
+
+    ' Mono's file and folder dialogs are forms of their own: the one titled strTitle (or showing strTitle) is
+    ' answered with the path ("": the name the dialog shows), as a user types a file name or picks a folder
+    Friend Sub subAnswerDialog(ByVal strTitle As String, ByVal strPath As String)
+        Dim tmr As New Timer With {.Interval = 200}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso (f.Text = strTitle OrElse fnControls(f).Any(Function(c) c.Text = strTitle)))
+                                 If IsNothing(frm) Then Exit Sub
+                                 tmr.Stop()
+                                 Dim tv As TreeView = fnControls(frm).OfType(Of TreeView).FirstOrDefault
+                                 If IsNothing(tv) Then
+                                     If strPath <> "" Then fnControls(frm).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strPath
+                                 Else
+                                     CType(tv.GetType.GetField("parentDialog", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(tv), FolderBrowserDialog).SelectedPath = strPath
+                                 End If
+                                 frm.AcceptButton.PerformClick()
+                             End Sub
+        tmr.Start()
+    End Sub
+
+    Private Shared Function fnControls(ByVal c As Control) As List(Of Control)
+        fnControls = New List(Of Control) From {c}
+        For Each cc As Control In c.Controls
+            fnControls.AddRange(fnControls(cc))
+        Next
+    End Function
+
     Friend Function fnEventRows(ByVal frm As Clt.frmMain, ByVal strColumn2 As String) As List(Of String)
         Return frm.dgvEvents.Rows.Cast(Of DataGridViewRow).Where(Function(r) CStr(r.Cells(2).Value) = strColumn2).Select(Function(r) CStr(r.Cells(3).Value)).ToList
     End Function
@@ -160,7 +195,17 @@ Public Class ServerProcessFixture
         IO.Directory.Delete(strCopy, True)
     End Sub
 
-    Private Shared Function fnFreePort() As Integer
+    ' a scalar from the copy's BMSistem.accdb
+    Friend Function fnDb(ByVal strSql As String) As Object
+        Using con As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(strCopy, "Database", "BMSistem.accdb"))
+            con.Open()
+            Using cmd As New Mono.Data.Sqlite.SqliteCommand(strSql, con)
+                Return cmd.ExecuteScalar
+            End Using
+        End Using
+    End Function
+
+    Friend Shared Function fnFreePort() As Integer
         Dim tl As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         tl.Start()
         fnFreePort = CType(tl.LocalEndpoint, Net.IPEndPoint).Port

@@ -42,7 +42,7 @@ Public Class DeskDeviceTests
 
     ' the mouse over a finger's label, as before its context menu opens
     Private Sub subFinger(ByVal intFinger As Integer)
-        GetType(Clt.frmUsers).GetMethod("lblF_MouseEnter", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmU, {fnLabel(intFinger), EventArgs.Empty})
+        subPointAtFinger(fnLabel(intFinger))
     End Sub
 
     Private Function fnLabel(ByVal intFinger As Integer) As Label
@@ -54,10 +54,6 @@ Public Class DeskDeviceTests
         subFinger(intFinger)
         frmU.tsmiEnroll.PerformClick()
     End Sub
-
-    Private Function fnNotice(ByVal strText As String) As Boolean
-        Return fnWaitFor(Function() Application.OpenForms.OfType(Of Clt.frmNotification).Any(Function(f) f.lblText.Text = strText), 10)
-    End Function
 
     ' Read card details: what each card details dialog shows, then the button fnButton picks is clicked
     Private Function fnCardDetails(ByVal fnButton As Func(Of Clt.frmCardDetailsUSB, Button)) As List(Of String)

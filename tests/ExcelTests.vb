@@ -48,32 +48,6 @@ Public MustInherit Class ExcelSession
         Return "60\" & Clt.fnCRC_Finger(arrFinger) & "\" & String.Join("|", arrFinger)
     End Function
 
-    ' Mono's file and folder dialogs are forms of their own: the one titled strTitle (or showing strTitle) is
-    ' answered with the path, as a user types a file name or picks a folder
-    Protected Sub subAnswerDialog(ByVal strTitle As String, ByVal strPath As String)
-        Dim tmr As New Timer With {.Interval = 200}
-        AddHandler tmr.Tick, Sub()
-                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso (f.Text = strTitle OrElse fnControls(f).Any(Function(c) c.Text = strTitle)))
-                                 If IsNothing(frm) Then Exit Sub
-                                 tmr.Stop()
-                                 Dim tv As TreeView = fnControls(frm).OfType(Of TreeView).FirstOrDefault
-                                 If IsNothing(tv) Then
-                                     fnControls(frm).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strPath
-                                 Else
-                                     CType(tv.GetType.GetField("parentDialog", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(tv), FolderBrowserDialog).SelectedPath = strPath
-                                 End If
-                                 frm.AcceptButton.PerformClick()
-                             End Sub
-        tmr.Start()
-    End Sub
-
-    Private Shared Function fnControls(ByVal c As Control) As List(Of Control)
-        fnControls = New List(Of Control) From {c}
-        For Each cc As Control In c.Controls
-            fnControls.AddRange(fnControls(cc))
-        Next
-    End Function
-
     ' Import Users from Excel with the workbook; every option ticked (ID rather than Site/User Code unless asked)
     Protected Function fnOpenImport(ByVal strFile As String, Optional ByVal blnSiteUserCode As Boolean = False) As Clt.frmImport
         subAnswerDialog(Clt.My.Resources.SelectExcelForImport, strFile)
@@ -92,16 +66,6 @@ Public MustInherit Class ExcelSession
 
     Protected Function fnUser(ByVal strName As String) As DataRow
         Return Clt.gdtUsers.Select("Name = '" & strName & "'").SingleOrDefault
-    End Function
-
-    ' the server's own database (the Access file of its copy)
-    Protected Function fnServerValue(ByVal strSql As String) As Object
-        Using con As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(srv.strCopy, "Database", "BMSistem.accdb"))
-            con.Open()
-            Using cmd As New Mono.Data.Sqlite.SqliteCommand(strSql, con)
-                Return cmd.ExecuteScalar
-            End Using
-        End Using
     End Function
 
 End Class
@@ -141,10 +105,10 @@ Public Class ExcelImportTests
         Assert.Equal("Imp Day", Clt.gdtAL.Rows.Find(rowAnn("AccessLevel"))("Name"))
         Assert.Equal(arrFinger, CType(rowAnn("F3"), Byte()))
         Assert.Null(fnUser("Imp Bad ID"))
-        Assert.Equal(2L, fnServerValue("SELECT COUNT(*) FROM Users WHERE Name LIKE 'Imp %'"))
-        Assert.Equal(131073L, fnServerValue("SELECT ID FROM Users WHERE Name = 'Imp Ann'"))
-        Assert.Equal(1L, fnServerValue("SELECT COUNT(*) FROM Department WHERE Name = 'Imp Sales'"))
-        Assert.Equal(1L, fnServerValue("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'Imp Day'"))
+        Assert.Equal(2L, srv.fnDb("SELECT COUNT(*) FROM Users WHERE Name LIKE 'Imp %'"))
+        Assert.Equal(131073L, srv.fnDb("SELECT ID FROM Users WHERE Name = 'Imp Ann'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Imp Sales'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM AccessLevels WHERE Name = 'Imp Day'"))
         frm.Close()
 
         ' again, Bob with another key code: Ann is skipped, Bob modified (yes to all), his ID kept
@@ -159,8 +123,8 @@ Public Class ExcelImportTests
         frm.btnImport.PerformClick()
         Assert.Equal({"Imp Ann: SKIP", "Imp Bob: EDITED"}, fnGrid(frm.dgvUsers))
         Assert.Equal(77, CInt(fnUser("Imp Bob")("Key_Code")))
-        Assert.Equal(77L, fnServerValue("SELECT Key_Code FROM Users WHERE Name = 'Imp Bob'"))
-        Assert.Equal(131074L, fnServerValue("SELECT ID FROM Users WHERE Name = 'Imp Bob'"))
+        Assert.Equal(77L, srv.fnDb("SELECT Key_Code FROM Users WHERE Name = 'Imp Bob'"))
+        Assert.Equal(131074L, srv.fnDb("SELECT ID FROM Users WHERE Name = 'Imp Bob'"))
     End Sub
 
     <Fact>
@@ -177,7 +141,7 @@ Public Class ExcelImportTests
         Assert.False(frm.btnImport.Enabled)
         Threading.Thread.Sleep(500)
         Application.DoEvents()
-        Assert.Equal(1L, fnServerValue("SELECT COUNT(*) FROM Users WHERE Name LIKE 'Can %'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Users WHERE Name LIKE 'Can %'"))
     End Sub
 
     <Fact>

@@ -9,8 +9,8 @@ Public Class ServerFixture
     Public Sub New()
         Srv.subStartupInitialization()
         Srv.subSetdaOperators()
-        Srv.gintPortEvents = fnFreePort()
-        Srv.gintPortLargeData = fnFreePort()
+        Srv.gintPortEvents = ServerProcessFixture.fnFreePort()
+        Srv.gintPortLargeData = ServerProcessFixture.fnFreePort()
         Dim thrServer As New Threading.Thread(Sub()
                                                   Call New Srv.frmKomunikacija().Show()
                                                   Application.Run()
@@ -22,13 +22,6 @@ Public Class ServerFixture
             Threading.Thread.Sleep(50)
         Loop
     End Sub
-
-    Private Shared Function fnFreePort() As Integer
-        Dim tl As New TcpListener(Net.IPAddress.Loopback, 0)
-        tl.Start()
-        fnFreePort = CType(tl.LocalEndpoint, Net.IPEndPoint).Port
-        tl.Stop()
-    End Function
 
 End Class
 

@@ -18,15 +18,6 @@ Public Class UsersTests
         Application.DoEvents()
     End Sub
 
-    Private Function fnDb(ByVal strSql As String) As Object
-        Using con As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(srv.strCopy, "Database", "BMSistem.accdb"))
-            con.Open()
-            Using cmd As New Mono.Data.Sqlite.SqliteCommand(strSql, con)
-                Return cmd.ExecuteScalar
-            End Using
-        End Using
-    End Function
-
     Private Function fnGridNames() As List(Of String)
         Return frmU.dgvUsers.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)).ToList
     End Function
@@ -60,12 +51,12 @@ Public Class UsersTests
         Assert.Equal(Clt.My.Resources.NewUser, frmU.btnNew.Text)
         Assert.True(fnWaitFor(Function() fnGridNames.Contains("Ana Petrova")))
 
-        Assert.Equal(131077L, fnDb("SELECT ID FROM Users WHERE Name = 'Ana Petrova'"))
-        Assert.Equal(4321L, fnDb("SELECT Key_Code FROM Users WHERE Name = 'Ana Petrova'"))
-        Assert.Equal(2L, fnDb("SELECT AccessLevel FROM Users WHERE Name = 'Ana Petrova'"))
-        Assert.Equal(1L, fnDb("SELECT Department FROM Users WHERE Name = 'Ana Petrova'"))
-        Assert.Equal(New Date(2025, 3, 1), CDate(fnDb("SELECT Start FROM Users WHERE Name = 'Ana Petrova'")).Date)
-        Assert.Equal(New Date(2027, 6, 30), CDate(fnDb("SELECT Stop FROM Users WHERE Name = 'Ana Petrova'")).Date)
+        Assert.Equal(131077L, srv.fnDb("SELECT ID FROM Users WHERE Name = 'Ana Petrova'"))
+        Assert.Equal(4321L, srv.fnDb("SELECT Key_Code FROM Users WHERE Name = 'Ana Petrova'"))
+        Assert.Equal(2L, srv.fnDb("SELECT AccessLevel FROM Users WHERE Name = 'Ana Petrova'"))
+        Assert.Equal(1L, srv.fnDb("SELECT Department FROM Users WHERE Name = 'Ana Petrova'"))
+        Assert.Equal(New Date(2025, 3, 1), CDate(srv.fnDb("SELECT Start FROM Users WHERE Name = 'Ana Petrova'")).Date)
+        Assert.Equal(New Date(2027, 6, 30), CDate(srv.fnDb("SELECT Stop FROM Users WHERE Name = 'Ana Petrova'")).Date)
         Dim n As String = Clt.gdtUsers.Rows.Count.ToString
         Assert.Equal(Clt.My.Resources.UsersTitle & n & " / " & n, frmU.Text)
     End Sub
@@ -82,20 +73,20 @@ Public Class UsersTests
         frmU.btnChange.PerformClick()
         Assert.Equal(Clt.My.Resources.Edit, frmU.btnChange.Text)
         Assert.True(fnWaitFor(Function() fnGridNames.Contains("Boris Kolev")))
-        Assert.Equal(2222L, fnDb("SELECT Key_Code FROM Users WHERE Name = 'Boris Kolev'"))
-        Assert.Equal(5001L, fnDb("SELECT ID FROM Users WHERE Name = 'Boris Kolev'"))
+        Assert.Equal(2222L, srv.fnDb("SELECT Key_Code FROM Users WHERE Name = 'Boris Kolev'"))
+        Assert.Equal(5001L, srv.fnDb("SELECT ID FROM Users WHERE Name = 'Boris Kolev'"))
     End Sub
 
     <Fact>
     Public Sub ChangeWithNothingChangedSendsNothing()
         Assert.True(fnAddUser("Cvetan", "5002"))
         subSelect("Cvetan")
-        Dim dLast As Object = fnDb("SELECT LastChange FROM Users WHERE Name = 'Cvetan'")
+        Dim dLast As Object = srv.fnDb("SELECT LastChange FROM Users WHERE Name = 'Cvetan'")
         frmU.btnChange.PerformClick()
         frmU.btnChange.PerformClick()
         Assert.Equal(Clt.My.Resources.NoChangesDone, Application.OpenForms.OfType(Of Clt.frmNotification).Single.lblText.Text)
         Threading.Thread.Sleep(1000)
-        Assert.Equal(dLast, fnDb("SELECT LastChange FROM Users WHERE Name = 'Cvetan'"))
+        Assert.Equal(dLast, srv.fnDb("SELECT LastChange FROM Users WHERE Name = 'Cvetan'"))
     End Sub
 
     <Fact>
@@ -106,7 +97,7 @@ Public Class UsersTests
         frmU.btnDelete.PerformClick()
         Assert.Equal("Dimitar" & vbNewLine & Clt.My.Resources.q101, listNotices.Single)
         Assert.True(fnWaitFor(Function() Not fnGridNames.Contains("Dimitar")))
-        Assert.Equal(0L, fnDb("SELECT COUNT(*) FROM Users WHERE Name = 'Dimitar'"))
+        Assert.Equal(0L, srv.fnDb("SELECT COUNT(*) FROM Users WHERE Name = 'Dimitar'"))
         Assert.DoesNotContain("Dimitar", frmU.cboxSearch.Items.Cast(Of String))
         Dim n As String = Clt.gdtUsers.Rows.Count.ToString
         Assert.Equal(Clt.My.Resources.UsersTitle & n & " / " & n, frmU.Text)
@@ -121,7 +112,7 @@ Public Class UsersTests
         Threading.Thread.Sleep(1000)
         Application.DoEvents()
         Assert.Contains("Elena", fnGridNames)
-        Assert.Equal(1L, fnDb("SELECT COUNT(*) FROM Users WHERE Name = 'Elena'"))
+        Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Users WHERE Name = 'Elena'"))
     End Sub
 
     <Fact>
@@ -130,12 +121,12 @@ Public Class UsersTests
         fnAddUser("Filip", "5006")
         Assert.Equal(Clt.My.Resources.UserNameExists, Application.OpenForms.OfType(Of Clt.frmNotification).Last.lblText.Text)
         Assert.Equal(Clt.My.Resources.SaveUser, frmU.btnNew.Text)
-        Assert.Equal(0L, fnDb("SELECT COUNT(*) FROM Users WHERE ID = 5006"))
+        Assert.Equal(0L, srv.fnDb("SELECT COUNT(*) FROM Users WHERE ID = 5006"))
         frmU.btnCancel.PerformClick()
 
         Assert.False(fnAddUser("Goran", "5005"))
         Assert.Equal(Clt.My.Resources.IDAlreadyBelongsTo & " Filip", Application.OpenForms.OfType(Of Clt.frmNotification).Last.lblText.Text)
-        Assert.Equal(0L, fnDb("SELECT COUNT(*) FROM Users WHERE Name = 'Goran'"))
+        Assert.Equal(0L, srv.fnDb("SELECT COUNT(*) FROM Users WHERE Name = 'Goran'"))
         frmU.btnCancel.PerformClick()
 
         ' changing a user to another user's ID
@@ -145,7 +136,7 @@ Public Class UsersTests
         frmU.txtId.Text = "5005"
         frmU.btnChange.PerformClick()
         Assert.Equal(Clt.My.Resources.IDAlreadyBelongsTo & " Filip", Application.OpenForms.OfType(Of Clt.frmNotification).Last.lblText.Text)
-        Assert.Equal(5007L, fnDb("SELECT ID FROM Users WHERE Name = 'Goran'"))
+        Assert.Equal(5007L, srv.fnDb("SELECT ID FROM Users WHERE Name = 'Goran'"))
     End Sub
 
     <Fact>
@@ -250,8 +241,8 @@ Public Class UsersTests
         Assert.NotNull(frmU.picFoto.Image)
         Assert.True(frmU.picFoto.Image.Width <= 124 AndAlso frmU.picFoto.Image.Height <= 148)
         frmU.btnChange.PerformClick()
-        Assert.True(fnWaitFor(Function() CLng(fnDb("SELECT length(Foto) FROM Users WHERE Name = 'Nikola Foto'")) > 0))
-        Using img As Drawing.Image = Clt.fnImageFromBytes(fnDb("SELECT Foto FROM Users WHERE Name = 'Nikola Foto'"))
+        Assert.True(fnWaitFor(Function() CLng(srv.fnDb("SELECT length(Foto) FROM Users WHERE Name = 'Nikola Foto'")) > 0))
+        Using img As Drawing.Image = Clt.fnImageFromBytes(srv.fnDb("SELECT Foto FROM Users WHERE Name = 'Nikola Foto'"))
             Assert.Equal(frmU.picFoto.Image.Size, img.Size)
         End Using
 
@@ -260,26 +251,7 @@ Public Class UsersTests
         frmU.btnUnsetFoto.PerformClick()
         Assert.Null(frmU.picFoto.Image)
         frmU.btnChange.PerformClick()
-        Assert.True(fnWaitFor(Function() 0L.Equals(fnDb("SELECT length(Foto) FROM Users WHERE Name = 'Nikola Foto'"))))
-    End Sub
-
-    ' Answers the next file dialog (Mono's own form) with this path, typed into its name box and confirmed.
-    Private Sub subAnswerFileDialog(ByVal strFile As String)
-        Dim tmr As New Timer With {.Interval = 300}
-        AddHandler tmr.Tick, Sub()
-                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Modal AndAlso Not TypeOf f Is Clt.frmNotification)
-                                 If IsNothing(frm) Then Exit Sub
-                                 tmr.Stop()
-                                 Dim listAll As New List(Of Control)
-                                 Dim subAdd As Action(Of Control) = Sub(c)
-                                                                        listAll.Add(c)
-                                                                        For Each cc As Control In c.Controls : subAdd(cc) : Next
-                                                                    End Sub
-                                 subAdd(frm)
-                                 listAll.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
-                                 listAll.OfType(Of Button).First(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", ""))).PerformClick()
-                             End Sub
-        tmr.Start()
+        Assert.True(fnWaitFor(Function() 0L.Equals(srv.fnDb("SELECT length(Foto) FROM Users WHERE Name = 'Nikola Foto'"))))
     End Sub
 
     ' Set photo from a file (scaled to fit 124 x 148), stored with the user
@@ -293,11 +265,11 @@ Public Class UsersTests
             Assert.True(fnAddUser("Petar Foto", "5015"))
             subSelect("Petar Foto")
             frmU.btnChange.PerformClick()
-            subAnswerFileDialog(strFile)
+            subAnswerDialog("Open", strFile)
             frmU.btnSetFoto.PerformClick()
             Assert.Equal(New Drawing.Size(124, 83), frmU.picFoto.Image.Size)
             frmU.btnChange.PerformClick()
-            Assert.True(fnWaitFor(Function() CLng(If(fnDb("SELECT length(Foto) FROM Users WHERE Name = 'Petar Foto'"), 0L)) > 0))
+            Assert.True(fnWaitFor(Function() CLng(If(srv.fnDb("SELECT length(Foto) FROM Users WHERE Name = 'Petar Foto'"), 0L)) > 0))
         Finally
             IO.File.Delete(strFile)
         End Try
@@ -315,7 +287,7 @@ Public Class UsersTests
         ' (paste is not tried: Mono's X11 clipboard gives no image back to GetImage)
         Assert.True(Clipboard.ContainsImage)
         Try
-            subAnswerFileDialog(strFile)
+            subAnswerDialog("Save As", strFile)
             frmU.tsmiSaveImageToFile.PerformClick()
             Using img As Drawing.Image = Drawing.Image.FromFile(strFile)
                 Assert.Equal(Drawing.Imaging.ImageFormat.Jpeg, img.RawFormat)
@@ -335,17 +307,12 @@ Public Class UsersTests
         frmU.arrFingersQuality(2) = 60 : frmU.arrFingers(2) = Enumerable.Repeat(CByte(7), 384).ToArray
         frmU.arrFingersQuality(5) = 50 : frmU.arrFingers(5) = Enumerable.Repeat(CByte(8), 384).ToArray
         frmU.btnChange.PerformClick()
-        Assert.True(fnWaitFor(Function() CInt(fnDb("SELECT Q2 FROM Users WHERE Name = '" & strName & "'")) = 60))
+        Assert.True(fnWaitFor(Function() CInt(srv.fnDb("SELECT Q2 FROM Users WHERE Name = '" & strName & "'")) = 60))
         Assert.True(fnWaitFor(Function() CInt(Clt.gdtUsers.Select("Name = '" & strName & "'").Single()("Q5")) = 50))
         subSelect(strName & " 2")
         subSelect(strName)
         frmU.btnChange.PerformClick()
         Assert.Equal("FingerON", frmU.lblF2.ImageKey)
-    End Sub
-
-    ' the finger menu acts on the finger label the mouse last entered
-    Friend Shared Sub subPointAtFinger(ByVal lbl As Label)
-        GetType(Control).GetMethod("OnMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lbl, {EventArgs.Empty})
     End Sub
 
     <Fact>
@@ -355,8 +322,8 @@ Public Class UsersTests
         frmU.tsmiDelete.PerformClick()
         Assert.Equal("FingerOFF", frmU.lblF2.ImageKey)
         frmU.btnChange.PerformClick()
-        Assert.True(fnWaitFor(Function() CInt(fnDb("SELECT Q2 FROM Users WHERE Name = 'Finger One'")) = 0))
-        Assert.Equal(50, CInt(fnDb("SELECT Q5 FROM Users WHERE Name = 'Finger One'")))
+        Assert.True(fnWaitFor(Function() CInt(srv.fnDb("SELECT Q2 FROM Users WHERE Name = 'Finger One'")) = 0))
+        Assert.Equal(50, CInt(srv.fnDb("SELECT Q5 FROM Users WHERE Name = 'Finger One'")))
     End Sub
 
     <Fact>
@@ -365,8 +332,8 @@ Public Class UsersTests
         frmU.tsmiDelete_All.PerformClick()
         Assert.Equal("FingerOFF", frmU.lblF5.ImageKey)
         frmU.btnChange.PerformClick()
-        Assert.True(fnWaitFor(Function() CInt(fnDb("SELECT Q5 FROM Users WHERE Name = 'Finger All'")) = 0))
-        Assert.Equal(0, CInt(fnDb("SELECT Q2 FROM Users WHERE Name = 'Finger All'")))
+        Assert.True(fnWaitFor(Function() CInt(srv.fnDb("SELECT Q5 FROM Users WHERE Name = 'Finger All'")) = 0))
+        Assert.Equal(0, CInt(srv.fnDb("SELECT Q2 FROM Users WHERE Name = 'Finger All'")))
     End Sub
 
 End Class
@@ -395,7 +362,7 @@ Public Class UsersEnrolmentTests
     ' the finger of this label enrolled from the reader node with this name
     Private Sub subEnrol(ByVal strReader As String, ByVal lblFinger As Label)
         frmU.tvEnroll.SelectedNode = frmU.tvEnroll.Nodes.Cast(Of TreeNode).SelectMany(Function(p) p.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = strReader)
-        UsersTests.subPointAtFinger(lblFinger)
+        subPointAtFinger(lblFinger)
         frmU.tsmiEnroll.PerformClick()
     End Sub
 
