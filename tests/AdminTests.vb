@@ -113,6 +113,22 @@ Public Class AdminTests
         Assert.Equal(0L, srv.fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Marketing'"))
     End Sub
 
+    ' the server gives a changed table a new date: the next login takes it again, not the cache
+    <Fact>
+    Public Sub ADepartmentAddedIsTakenAgainAtTheNextLogin()
+        frmM.tvUsers.SelectedNode = frmM.tvUsers.Nodes("Departments")
+        frmM.tsmiDepartments_Add.PerformClick()
+        fnForm(Of Clt.frmDepartment).txtName.Text = "Stores"
+        fnForm(Of Clt.frmDepartment).btnChange.PerformClick()
+        Assert.True(fnWaitFor(Function() fnNode("Departments", "Stores") IsNot Nothing))
+        subExitClient(frmM)
+
+        Clt.gblnKRAJ = False
+        Dim frm As Clt.frmMain = fnStartClient()
+        Assert.Contains("Department", fnEventRows(frm, "Receiving..."))
+        Assert.Contains("Stores", frm.tvUsers.Nodes("Departments").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+    End Sub
+
     <Fact>
     Public Sub OperatorAddChangeDelete()
         frmM.tsmiOperatorsAdd.PerformClick()

@@ -26,6 +26,12 @@ Partial Module modFunkcii
             Case "SQL"
                 adapterSQL.Update(dt)
         End Select
+        'a table but Users gets a new date, so the clients take it again rather than their cache
+        Dim intTable As Integer = Array.IndexOf(garrTableNames, Split(If(gstrDBType = "Access", CType(adapterAccess.SelectCommand, IDbCommand), adapterSQL.SelectCommand).CommandText)(3))
+        If intTable >= 0 AndAlso intTable <> 6 Then
+            garrTablesDate(intTable) = Now.ToOADate
+            fnWriteTableChangeDateToFile()
+        End If
     End Sub
 
     'the columns first (DateTime columns as UTC), then the rows; dt.TableName is the database table
