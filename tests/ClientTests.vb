@@ -495,4 +495,32 @@ Public Class ClientServerTests
         Assert.True(fnConnected(fnStartClient()))
     End Sub
 
+    ' Program > Exit clicked in a client process of its own (bin/Client's ValriFen.exe): the process ends
+    <Fact>
+    Public Sub ExitEndsTheClientProcess()
+        subWriteServer("Test", srv.intPort, "admin", True)
+        Dim strTmp As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+        Dim psi As New ProcessStartInfo("mono", "ValriFen.exe") With {.WorkingDirectory = fnPath(""), .UseShellExecute = False}
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        psi.EnvironmentVariables("TMPDIR") = strTmp
+        Dim prc As Process = Process.Start(psi)
+        Try
+            ' the title names the database type once the client is logged in
+            Dim strWindow As String = fnXdotool("search --sync --name "" - Access - """)
+            Threading.Thread.Sleep(2000)
+            fnXdotool("mousemove --window " & strWindow & " 40 14 click 1 sleep 1 mousemove --window " & strWindow & " 60 38 click 1")
+            Assert.True(prc.WaitForExit(20000))
+        Finally
+            If Not prc.HasExited Then prc.Kill()
+            IO.Directory.Delete(strTmp, True)
+        End Try
+    End Sub
+
+    Private Shared Function fnXdotool(ByVal strArgs As String) As String
+        Using prc As Process = Process.Start(New ProcessStartInfo("xdotool", strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            If Not prc.WaitForExit(30000) Then prc.Kill()
+            Return prc.StandardOutput.ReadToEnd.Trim
+        End Using
+    End Function
+
 End Class

@@ -144,6 +144,24 @@ Public Class ExcelImportTests
         Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Users WHERE Name LIKE 'Can %'"))
     End Sub
 
+    ' the Import click queued as a tmrEvents tick starts: every row is still confirmed and stored
+    <Fact>
+    Public Sub ImportClickedWhileTheServerIsReadStoresEveryRow()
+        Dim frm As Clt.frmImport = fnOpenImport(fnWorkbook({"Tick One", "327681"}, {"Tick Two", "327682"}, {"Tick Three", "327683"}))
+        frm.btnCheckData.PerformClick()
+        Dim frmK As Clt.frmKomunikacija = Clt.My.MyProject.Forms.frmKomunikacija
+        Dim hnd As EventHandler = Nothing
+        hnd = Sub()
+                  RemoveHandler frmK.tmrEvents.Tick, hnd
+                  frm.BeginInvoke(New MethodInvoker(AddressOf frm.btnImport.PerformClick))
+              End Sub
+        AddHandler frmK.tmrEvents.Tick, hnd
+        ' the form's own handler is joined again, after this one
+        frmK.tmrEvents = frmK.tmrEvents
+        Assert.True(fnWaitFor(Function() fnGrid(frm.dgvUsers).All(Function(s) s.EndsWith(": ADDED")), 20))
+        Assert.Equal(3L, srv.fnDb("SELECT COUNT(*) FROM Users WHERE Name LIKE 'Tick %'"))
+    End Sub
+
     <Fact>
     Public Sub CheckDataRejectsRowsWithTheirReason()
         Dim strLong As String = New String("d"c, 31)

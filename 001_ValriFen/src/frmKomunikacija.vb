@@ -826,7 +826,6 @@ L0:
             fnSendCommandToServer()
         End If
 
-        System.Windows.Forms.Application.DoEvents()
         tmrEvents.Enabled = Not gblnKRAJ
 
     End Sub
