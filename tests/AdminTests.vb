@@ -140,6 +140,22 @@ Public Class AdminTests
     End Sub
 
     <Fact>
+    Public Sub RightClickOpensTheMenuOfTheClickedOperator()
+        frmM.tvUsers.SelectedNode = frmM.tvUsers.Nodes("AccessLevel")
+        Dim tn As TreeNode = fnNode("Operators", "Admin")
+        tn.EnsureVisible()
+        ' the right button down and up, as the tree's window gets them (WM_RBUTTONDOWN, WM_RBUTTONUP)
+        For Each intMsg As Integer In {&H204, &H205}
+            GetType(TreeView).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frmM.tvUsers,
+                {Message.Create(frmM.tvUsers.Handle, intMsg, New IntPtr(If(intMsg = &H204, 2, 0)), New IntPtr(tn.Bounds.X + 5 + ((tn.Bounds.Y + 2) << 16)))})
+        Next
+        Assert.True(frmM.cmsOperator.Visible)
+        Assert.Same(tn, frmM.tvUsers.SelectedNode)
+        Assert.True(frmM.tsmiChangeOperatorPassword.Visible)
+        frmM.cmsOperator.Close()
+    End Sub
+
+    <Fact>
     Public Sub ChangeOwnPassword()
         frmM.tsmiChangeOperatorPassword.PerformClick()
         With fnForm(Of Clt.frmChangeOperatorPassword)()

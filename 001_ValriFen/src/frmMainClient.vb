@@ -219,6 +219,10 @@ Partial Public Class frmMain
         tvSystem.SelectedNode = e.Node
     End Sub
 
+    Private Sub tvSystem_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvSystem.MouseDown, tvUsers.MouseDown
+        If e.Button = Windows.Forms.MouseButtons.Right AndAlso sender.GetNodeAt(e.Location) IsNot Nothing Then sender.SelectedNode = sender.GetNodeAt(e.Location)
+    End Sub
+
     Private Sub tsmiEditPortal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiEditPortal.Click
         gblnNew = False
         frmPortal.Show(Me)
