@@ -172,6 +172,23 @@ Partial Public Class ServerTests
                     End Sub)
     End Sub
 
+    ' the stand-in stopped: two users uploaded to its reader wait, and the server window's status bar counts them until 224/54 deletes them
+    <Fact>
+    Public Sub ServerWindowShowsThePendingUpdates()
+        Dim fnLabel As Func(Of String) = Function() frmServer.Invoke(Function() Srv.My.MyProject.Forms.frmMain.tsslPendingUpdates.Text)
+        subAsClient(Sub(s, k)
+                        procPortal.Kill()
+                        procPortal.WaitForExit()
+                        fnReply(s, k, fnReaderHead(1, 33, PORTAL), 90)
+                        subSend(s, fnCommand(4, 52, R_FINGER), k)
+                        fnReply(s, k, {4, 52})
+                        subWaitUntil(Function() fnLabel() = "2", 20)
+                        subSend(s, {224, 54}, k)
+                        subWaitUntil(Function() fnLabel() = "0", 20)
+                        subStartPortalStandIn()
+                    End Sub)
+    End Sub
+
     <Fact>
     Public Sub ServerSendsBeaconsToThePortal()
         subPortalReady()

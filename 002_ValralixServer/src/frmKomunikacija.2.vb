@@ -235,6 +235,7 @@ Partial Public Class frmKomunikacija
             glistMessageForClient.AddRange(System.BitConverter.GetBytes(8))
             glistMessageForClient.AddRange(System.BitConverter.GetBytes(glistClients.Count))
             glistMessageForClient.AddRange(System.BitConverter.GetBytes(listPendingUpdates.Count))
+            frmMain.tsslPendingUpdates.Text = listPendingUpdates.Count.ToString
             subSendEventToAllClients()
         End If
     End Sub

@@ -74,7 +74,7 @@ Public Class frmLogin
 
   End Sub
 
-  Private Sub listOperator_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+  Private Sub listOperator_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles listOperator.KeyUp
     If e.KeyCode = Keys.Enter Then
       Me.ActiveControl = txtPassword
     End If
