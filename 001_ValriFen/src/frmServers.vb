@@ -9,10 +9,16 @@ Public Class frmServers
     End Sub
 
     Private Sub frmServers_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' The rows of srv.txt (Name, IP, Port, AutoLogon, User, Password, Default) are edited in place.
+        ' The rows of srv.txt (Name, IP, Port, AutoLogon, User, Password, Default) are edited as copies in the grid:
+        ' bound to the table, Mono's grid commits an empty row each time its new row is entered.
         gdtServersFile.Columns("AutoLogon").DefaultValue = "False"
         gdtServersFile.Columns("Default").DefaultValue = "False"
-        dgvServers.DataSource = gdtServersFile
+        For Each nColumn As DataColumn In gdtServersFile.Columns
+            dgvServers.Columns.Add(nColumn.ColumnName, nColumn.ColumnName)
+        Next
+        For Each nRow As DataRow In gdtServersFile.Rows
+            dgvServers.Rows.Add(nRow.ItemArray)
+        Next
     End Sub
 
     Private Sub frmServers_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -24,8 +30,12 @@ Public Class frmServers
     Private Sub btnChange_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChange.Click
         Try
             dgvServers.EndEdit()
-            BindingContext(gdtServersFile).EndCurrentEdit()
-            File.WriteAllBytes(My.Application.Info.DirectoryPath & "\srv.txt", fnSerializeAndCompressDATATABLE(gdtServersFile))
+            Dim dtServers As DataTable = gdtServersFile.Clone
+            For Each dgvRow As DataGridViewRow In dgvServers.Rows
+                If Not dgvRow.IsNewRow Then dtServers.Rows.Add(dgvRow.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value).ToArray)
+            Next
+            File.WriteAllBytes(My.Application.Info.DirectoryPath & "\srv.txt", fnSerializeAndCompressDATATABLE(dtServers))
+            gdtServersFile = dtServers
             gdtServersFile.AcceptChanges()
             ' Connect To lists the servers again, as frmMain_Load does.
             frmMain.tsmiConnectToServer.DropDownItems.Clear()
