@@ -369,6 +369,20 @@ Public Class ClientTests
     End Sub
 
     <Fact>
+    Public Sub AboutClosesOnOKAndEsc()
+        subWriteServer("Test", 1, "admin", False)
+        Dim frmM As Clt.frmMain = fnStartClient()
+        frmM.tsmiAboutPROS.PerformClick()
+        Dim frm As Clt.frmAbout = Application.OpenForms.OfType(Of Clt.frmAbout).Single
+        frm.btnOK.PerformClick()
+        Assert.True(frm.IsDisposed)
+        frmM.tsmiAboutPROS.PerformClick()
+        frm = Application.OpenForms.OfType(Of Clt.frmAbout).Single
+        GetType(Form).GetMethod("ProcessDialogKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {Keys.Escape})
+        Assert.True(frm.IsDisposed)
+    End Sub
+
+    <Fact>
     Public Sub HelpOpensTheHelpFileOfTheLanguage()
         ' Mono's Help.ShowHelp starts the program MONO_HELP_VIEWER names with the file: here one that notes it
         Dim strViewer As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())

@@ -21,6 +21,11 @@ Public Class frmAbout
         lblWeb.Text = gstrCompanyWeb
     End Sub
 
+    ' Shown with Show(owner): a button's DialogResult alone does not close it (OK is also the Esc button).
+    Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
+        If Not Me.Modal Then Me.Close()
+    End Sub
+
     Private Sub lblWeb_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles lblWeb.LinkClicked
         Process.Start(gstrCompanyWeb)
     End Sub
