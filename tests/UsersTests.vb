@@ -151,22 +151,26 @@ Public Class UsersTests
         Assert.Equal("Ivana", frmU.dgvUsers.CurrentRow.Cells(0).Value)
     End Sub
 
-    ' frmUsersFilter answered with its name filter, then Clear filters
-    <Fact>
-    Public Sub FilterByNameAndClearFilters()
-        Assert.True(fnAddUser("Jana Filter", "5010"))
-        Assert.True(fnAddUser("Kiril", "5011"))
+    ' Filter, frmUsersFilter answered with its name filter
+    Private Sub subFilterByName(ByVal strName As String)
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  Dim frm As Clt.frmUsersFilter = Application.OpenForms.OfType(Of Clt.frmUsersFilter).FirstOrDefault(Function(f) f.Visible)
                                  If IsNothing(frm) Then Exit Sub
                                  tmr.Stop()
                                  frm.chkName.Checked = True
-                                 frm.txtName.Text = "filt"
+                                 frm.txtName.Text = strName
                                  frm.btnApply.PerformClick()
                              End Sub
         tmr.Start()
         frmU.btnFilter.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub FilterByNameAndClearFilters()
+        Assert.True(fnAddUser("Jana Filter", "5010"))
+        Assert.True(fnAddUser("Kiril", "5011"))
+        subFilterByName("filt")
         Assert.Equal({"Jana Filter"}, fnGridNames)
         Assert.Equal(Drawing.Color.Red, frmU.btnFilter.ForeColor)
         Assert.Equal(Clt.My.Resources.UsersTitle & "1 / " & Clt.gdtUsers.Rows.Count, frmU.Text)
@@ -174,6 +178,21 @@ Public Class UsersTests
         frmU.btnClearFilters.PerformClick()
         Assert.Equal(Clt.gdtUsers.Rows.Count, fnGridNames.Count)
         Assert.False(Clt.stUsersFilter.blnUserName)
+    End Sub
+
+    ' after Filter and after Clear filters the first user shown is the selected one, and Edit edits it
+    <Fact>
+    Public Sub FilterAndClearFiltersSelectTheFirstUserShown()
+        Assert.True(fnAddUser("Zoran Shown", "5020"))
+        Assert.True(fnAddUser("Petra Shown", "5021"))
+        subSelect("Petra Shown")
+        subFilterByName("zoran")
+        Assert.Equal("Zoran Shown", frmU.txtName.Text)
+        frmU.btnChange.PerformClick()
+        Assert.Equal(Clt.My.Resources.Save, frmU.btnChange.Text)
+        frmU.btnCancel.PerformClick()
+        frmU.btnClearFilters.PerformClick()
+        Assert.Equal(fnGridNames.First, frmU.txtName.Text)
     End Sub
 
     ' the filter rules of subLoadUsers: access level, department, validity start and end before/after a date

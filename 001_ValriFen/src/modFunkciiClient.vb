@@ -159,7 +159,10 @@ Partial Module modFunkciiClient
             .cboxSearch.Items.Clear()
             .cboxSearchByID.Items.Clear()
             For Each dr As DataRow In gdtUsers.Select(String.Join(" AND ", listFilter), "Name")
-                .dgvUsers.Rows(.dgvUsers.Rows.Add(dr("Name").ToString)).Tag = dr("RedBr")
+                ' the Tag before the row is added: adding the first row enters its cell, and dgvUsers_CellEnter reads it
+                Dim dgvRow As New DataGridViewRow With {.Tag = dr("RedBr")}
+                dgvRow.CreateCells(.dgvUsers, dr("Name").ToString)
+                .dgvUsers.Rows.Add(dgvRow)
                 .cboxSearch.Items.Add(dr("Name").ToString)
                 .cboxSearchByID.Items.Add(dr("ID").ToString)
             Next
