@@ -178,6 +178,8 @@ Public Class UsersTests
         frmU.btnClearFilters.PerformClick()
         Assert.Equal(Clt.gdtUsers.Rows.Count, fnGridNames.Count)
         Assert.False(Clt.stUsersFilter.blnUserName)
+        Assert.Equal(Drawing.SystemColors.ControlText, frmU.btnFilter.ForeColor)
+        Assert.False(frmU.btnClearFilters.Enabled)
     End Sub
 
     ' after Filter and after Clear filters the first user shown is the selected one, and Edit edits it

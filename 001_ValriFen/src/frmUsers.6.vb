@@ -39,6 +39,8 @@ Partial Public Class frmUsers
     Private Sub btnClearFilters_Click(sender As Object, e As EventArgs) Handles btnClearFilters.Click
         subResetUsersFilter()
         subLoadUsers()
+        ' no filter is on: the filter button's colour as btnFilter_Click leaves it, and with it Clear disabled
+        btnFilter.ForeColor = SystemColors.ControlText
         subButtonsVisibility(stButtonPressed.formLoad) 'sega selektiraj korisnik da ima zatamnuvanja
         Me.Text = My.Resources.UsersTitle & dgvUsers.Rows.Count.ToString & " / " & gdtUsers.Rows.Count.ToString
     End Sub
