@@ -34,6 +34,8 @@ Module modFormControls
             If intMode = enumFormInitializeOptions.Boje AndAlso TypeOf ctl Is GroupBox AndAlso gcolorTitle.A > 0 Then ctl.ForeColor = gcolorTitle
         End If
         If TypeOf ctl Is ToolStrip Then subLocaliseItems(CType(ctl, ToolStrip).Items, strFormName, rm)
+        ' Mono's New ContextMenuStrip(components) leaves it out of components: it is reached through its control
+        If Not IsNothing(ctl.ContextMenuStrip) Then subLocaliseItems(ctl.ContextMenuStrip.Items, strFormName, rm)
         If TypeOf ctl Is DataGridView Then
             For Each col As DataGridViewColumn In CType(ctl, DataGridView).Columns
                 strText = rm.GetString(strFormName & "_" & col.Name & "_HeaderText")
