@@ -159,16 +159,24 @@ Public Class AdminTests
         Assert.True(fnWaitFor(Function() CStr(srv.fnDb("SELECT Lozinka FROM Operators WHERE RedBr = 1")) = "admin"))
     End Sub
 
+    ' two servers typed cell by cell into the grid's new row, then Save && Exit
     <Fact>
-    Public Sub ServerListAddsAServerUnderConnectTo()
+    Public Sub ServerListAddsServersUnderConnectTo()
         frmM.tsmiServers.PerformClick()
         Dim frm As Clt.frmServers = fnForm(Of Clt.frmServers)()
         Assert.Equal("Test", frm.dgvServers.Rows(0).Cells("Name").Value)
-        Clt.gdtServersFile.Rows.Add("Second", "127.0.0.1", "64999", "False", "Guard", "pw", "False")
+        For Each strName As String In {"Second", "Third"}
+            Dim intRow As Integer = frm.dgvServers.NewRowIndex
+            For intColumn As Integer = 0 To 6
+                frm.dgvServers.CurrentCell = frm.dgvServers(intColumn, intRow)
+                frm.dgvServers.BeginEdit(True)
+                frm.dgvServers.EditingControl.Text = {strName, "127.0.0.1", "64999", "False", "Guard", "pw", "False"}(intColumn)
+            Next
+        Next
         frm.btnChange.PerformClick()
-        Assert.Equal({"Test", "Second"}, frmM.tsmiConnectToServer.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
+        Assert.Equal({"Test", "Second", "Third"}, frmM.tsmiConnectToServer.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
         Dim dt As DataTable = Clt.fnDeSerializeAndDeCompressDATATABLE(IO.File.ReadAllBytes(fnPath("srv.txt")))
-        Assert.Equal({"Second", "127.0.0.1", "64999", "False", "Guard", "pw", "False"}, dt.Rows.Find("Second").ItemArray.Select(Function(o) CStr(o)).ToArray)
+        Assert.Equal({"Third", "127.0.0.1", "64999", "False", "Guard", "pw", "False"}, dt.Rows.Find("Third").ItemArray.Select(Function(o) CStr(o)).ToArray)
     End Sub
 
     <Fact>

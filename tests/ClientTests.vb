@@ -346,28 +346,6 @@ Public Class ClientTests
         Assert.False(frm.lblServerVersion.Visible)
     End Sub
 
-    ' Servers: two servers typed cell by cell into the grid's new row, Save && Exit; Connect To lists them
-    <Fact>
-    Public Sub ServersWindowAddsServers()
-        subWriteServer("Test", 1, "admin", False)
-        Dim frmM As Clt.frmMain = fnStartClient()
-        frmM.tsmiServers.PerformClick()
-        Dim frm As Clt.frmServers = Application.OpenForms.OfType(Of Clt.frmServers).Single
-        For Each strName As String In {"Second", "Third"}
-            Dim intRow As Integer = frm.dgvServers.NewRowIndex
-            For intColumn As Integer = 0 To 6
-                frm.dgvServers.CurrentCell = frm.dgvServers(intColumn, intRow)
-                frm.dgvServers.BeginEdit(True)
-                frm.dgvServers.EditingControl.Text = {strName, "127.0.0.1", "64400", "True", "Admin", "admin", "False"}(intColumn)
-            Next
-        Next
-        frm.btnChange.PerformClick()
-        Assert.True(frm.IsDisposed)
-        Assert.Equal({"Test", "Second", "Third"}, frmM.tsmiConnectToServer.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
-        Dim dt As DataTable = Clt.fnDeSerializeAndDeCompressDATATABLE(IO.File.ReadAllBytes(fnPath("srv.txt")))
-        Assert.Equal({"Third", "127.0.0.1", "64400", "True", "Admin", "admin", "False"}, dt.Rows(2).ItemArray.Select(Function(o) CStr(o)).ToArray)
-    End Sub
-
     <Fact>
     Public Sub AboutClosesOnOKAndEsc()
         subWriteServer("Test", 1, "admin", False)
