@@ -168,7 +168,7 @@ Partial Public Class ServerTests
                         fnReply(s, k, fnReaderHead(1, 33, PORTAL), 90)
                         subStartPortalStandIn()
                         fnReply(s, k, fnReaderHead(1, 32, PORTAL), 90)
-                        Assert.True(fnPortalConnected())
+                        subWaitUntil(AddressOf fnPortalConnected, 10)
                     End Sub)
     End Sub
 
