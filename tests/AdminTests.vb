@@ -46,6 +46,15 @@ Public Class AdminTests
         Return Clt.gdtUsers.Select("Name = '" & strName & "'").Single
     End Function
 
+    ' a department added from the Departments menu, once it shows in the tree
+    Private Sub subAddDepartment(ByVal strName As String)
+        frmM.tvUsers.SelectedNode = frmM.tvUsers.Nodes("Departments")
+        frmM.tsmiDepartments_Add.PerformClick()
+        fnForm(Of Clt.frmDepartment).txtName.Text = strName
+        fnForm(Of Clt.frmDepartment).btnChange.PerformClick()
+        Assert.True(fnWaitFor(Function() fnNode("Departments", strName) IsNot Nothing))
+    End Sub
+
     Private Sub subStartServerAgain()
         ' the service manager starts the server again after it ends
         Assert.True(srv.prc.WaitForExit(20000))
@@ -90,11 +99,7 @@ Public Class AdminTests
 
     <Fact>
     Public Sub DepartmentAddChangeDelete()
-        frmM.tvUsers.SelectedNode = frmM.tvUsers.Nodes("Departments")
-        frmM.tsmiDepartments_Add.PerformClick()
-        fnForm(Of Clt.frmDepartment).txtName.Text = "Sales"
-        fnForm(Of Clt.frmDepartment).btnChange.PerformClick()
-        Assert.True(fnWaitFor(Function() fnNode("Departments", "Sales") IsNot Nothing))
+        subAddDepartment("Sales")
         Assert.Equal(1L, srv.fnDb("SELECT COUNT(*) FROM Department WHERE Name = 'Sales'"))
 
         frmM.tvUsers.SelectedNode = fnNode("Departments", "Sales")
@@ -116,11 +121,7 @@ Public Class AdminTests
     ' the server gives a changed table a new date: the next login takes it again, not the cache
     <Fact>
     Public Sub ADepartmentAddedIsTakenAgainAtTheNextLogin()
-        frmM.tvUsers.SelectedNode = frmM.tvUsers.Nodes("Departments")
-        frmM.tsmiDepartments_Add.PerformClick()
-        fnForm(Of Clt.frmDepartment).txtName.Text = "Stores"
-        fnForm(Of Clt.frmDepartment).btnChange.PerformClick()
-        Assert.True(fnWaitFor(Function() fnNode("Departments", "Stores") IsNot Nothing))
+        subAddDepartment("Stores")
         subExitClient(frmM)
 
         Clt.gblnKRAJ = False
@@ -332,10 +333,7 @@ Public Class AdminTests
         frmM.tsmiDepartment_Delete.PerformClick()
         Assert.Empty(Application.OpenForms.OfType(Of Clt.frmNotification))
 
-        frmM.tsmiDepartments_Add.PerformClick()
-        fnForm(Of Clt.frmDepartment).txtName.Text = "Workshop"
-        fnForm(Of Clt.frmDepartment).btnChange.PerformClick()
-        Assert.True(fnWaitFor(Function() fnNode("Departments", "Workshop") IsNot Nothing))
+        subAddDepartment("Workshop")
         fnAddUser("Workshop user", 1, CInt(fnNode("Departments", "Workshop").Name), 4001)
         frmM.tvUsers.SelectedNode = fnNode("Departments", "Workshop")
         subAnswerNotice(DialogResult.Yes)

@@ -53,10 +53,7 @@ Partial Public Class ServerTests
     ' once: the stand-in, the server's tables as frmMain_Load fills them (the reader types as Info.txt names them), the portal, readers and users
     Private Shared Sub subPortalReady()
         If procPortal Is Nothing Then
-            Dim tl As New TcpListener(Net.IPAddress.Loopback, 0)
-            tl.Start()
-            intPortalPort = CType(tl.LocalEndpoint, Net.IPEndPoint).Port
-            tl.Stop()
+            intPortalPort = ServerProcessFixture.fnFreePort()
             subStartPortalStandIn()
             AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() If Not procPortal.HasExited Then procPortal.Kill()
             AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() If Not procPortal.HasExited Then procPortal.Kill()
