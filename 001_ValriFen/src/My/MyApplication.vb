@@ -172,8 +172,22 @@ Partial Friend Class MyApplication
         ' Citire din fisier a DataTable-ului în care sunt memorate servere ( daca fisierul v-a fi corupt va fi creat un alt fisier cu valoarile prestabilite )
         Dim _strServerFile As String = My.Application.Info.DirectoryPath & "\srv.txt"
         Dim _dataByte() As Byte
+        Dim _blnServerFileCorrupted As Boolean
 
-        If File.Exists(_strServerFile) = False Then
+        If File.Exists(_strServerFile) Then
+            Try
+                _dataByte = File.ReadAllBytes(_strServerFile)
+                ' A read or decode failure, or a Nothing result, marks the file as corrupt and a
+                ' new file with the default local server is written below.
+                gdtServersFile = fnDeSerializeAndDeCompressDATATABLE(_dataByte)
+                If Not IsNothing(gdtServersFile) Then gdtServersFile.AcceptChanges() Else _blnServerFileCorrupted = True
+            Catch ex As Exception
+                ' Fisier corupt
+                _blnServerFileCorrupted = True
+            End Try
+        End If
+
+        If File.Exists(_strServerFile) = False OrElse _blnServerFileCorrupted Then
             ' Fisier Servers Lipsa
             ' Creare Fisier
             gdtServersFile = New DataTable
@@ -192,16 +206,6 @@ Partial Friend Class MyApplication
             ' Salvare DataTable în fisierul text
             File.WriteAllBytes(_strServerFile, _dataByte)
             gdtServersFile.AcceptChanges()
-        Else
-            Try
-                _dataByte = File.ReadAllBytes(_strServerFile)
-                ' A read or decode failure is swallowed, leaving gdtServersFile as this step found
-                ' it. A Nothing result skips AcceptChanges.
-                gdtServersFile = fnDeSerializeAndDeCompressDATATABLE(_dataByte)
-                If Not IsNothing(gdtServersFile) Then gdtServersFile.AcceptChanges()
-            Catch ex As Exception
-                ' Fisier corupt
-            End Try
         End If
 
         ' Alocarea limbii pentru Client
