@@ -135,8 +135,12 @@ Public Class frmAccessLevel
                         NotificationStyle = 3
                         Dim frmNot As New frmNotification
                         frmNot.Show()
+                        btnChange.Enabled = True
                         Exit Sub
                     End If
+                Else
+                    btnChange.Enabled = True
+                    Exit Sub
                 End If
             Else
                 If fnHasChangesInDATAROW_PutNULLs(rowAL, rowNew) Then
@@ -155,8 +159,12 @@ Public Class frmAccessLevel
                             NotificationStyle = 3
                             Dim frmNot As New frmNotification
                             frmNot.Show()
+                            btnChange.Enabled = True
                             Exit Sub
                         End If
+                    Else
+                        btnChange.Enabled = True
+                        Exit Sub
                     End If
                 Else
                     gimgIcon = My.Resources.Client_Icon_Info
