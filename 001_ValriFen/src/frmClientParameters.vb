@@ -7,12 +7,16 @@ Public Class frmClientParameters
     End Sub
 
     Private Sub btnChange_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChange.Click
-        ' Any error, including one from writing the settings file, is skipped, so the dialog
-        ' closes either way.
-        On Error Resume Next
+        ' An error from writing the settings file is shown to the user, and the dialog
+        ' stays open.
         gblnUseCache = chkUseCache.Checked
 
-        subUpdateIniFile()
+        Try
+            subUpdateIniFile()
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+            Exit Sub
+        End Try
 
 
         Me.Close()
