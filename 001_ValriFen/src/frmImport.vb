@@ -1615,8 +1615,8 @@ Kraj:
         Try
             If chbName.Checked = True Then
                 Dim rowNew, rowOriginal As DataRow
-                ' rowNew and rowOriginal are created once and reused for every row. For a new
-                ' user, only the columns assigned below are set.
+                ' rowNew and rowOriginal are created once here, and each new user gets a fresh
+                ' rowNew. For a new user, only the columns assigned below are set.
                 rowNew = gdtUsers.NewRow
                 rowOriginal = gdtUsers.NewRow
 
@@ -1642,6 +1642,7 @@ Kraj:
                             blnNewUser = rowExcel("NewUser")
 
                             If blnNewUser = True Then
+                                rowNew = gdtUsers.NewRow
                                 rowNew("Name") = rowExcel("User").ToString
                                 If chbDepartment.Checked = True Then
                                     rowNew("Department") = fnGet_Department(rowExcel("Department").ToString)
@@ -1925,7 +1926,7 @@ Kraj:
                 If freeID > 4294967295 Then
                     freeID = 1
                 End If
-                Exit For
+                Return ID
             ElseIf intIDex >= freeID AndAlso intIDex = freeID Then
                 freeID = freeID + 1
                 If freeID > 4294967295 Then
@@ -1937,7 +1938,7 @@ Kraj:
                     ID = freeID
                     listIDs.Add(freeID)
                 End If
-                Exit For
+                Return ID
             End If
         Next
         ' ID stays 0 when nothing from intStartIndex on is at or above freeID. Every listed ID is
