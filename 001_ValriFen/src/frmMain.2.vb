@@ -259,10 +259,12 @@ Partial Public Class frmMain
         ' Errors are suppressed statement by statement, so a failed step does not stop the ones
         ' after it.
         On Error Resume Next
+        Dim bytReader() As Byte = BitConverter.GetBytes(CInt(tvSystem.SelectedNode.Name))
+        If Err.Number <> 0 Then Exit Sub
         glistMessageForServer.Clear()
         glistMessageForServer.Add(4)
         glistMessageForServer.Add(49)
-        glistMessageForServer.AddRange(BitConverter.GetBytes(CInt(tvSystem.SelectedNode.Name)))
+        glistMessageForServer.AddRange(bytReader)
         If frmKomunikacija.fnSendCommandToServer() = False Then
             gimgIcon = My.Resources.Client_Icon_Exclamation
             gblnNotificationAutomaticallyCloses = False
