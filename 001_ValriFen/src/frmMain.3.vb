@@ -275,7 +275,7 @@ Partial Public Class frmMain
 
     End Sub
     Private Sub tsmiRestoreBackup_Click(sender As System.Object, e As System.EventArgs) Handles tsmiRestoreBackup.Click
-        Dim OpenFileDialog1 As OpenFileDialog
+        Dim OpenFileDialog1 As OpenFileDialog = Nothing
         Dim bytBackup() As Byte
 
         Try
@@ -336,6 +336,8 @@ Partial Public Class frmMain
 
         Catch ex As Exception
             dgvEvents.Rows.Insert(0, Now, "frmMain", "tsmiRestoreBackup_Click", "Exception", ex.Message, "", "", "", ilIkoni.Images("Exception"), "", "")
+        Finally
+            If OpenFileDialog1 IsNot Nothing Then OpenFileDialog1.Dispose()
         End Try
 
     End Sub
