@@ -137,7 +137,9 @@ Partial Public Class frmMain
 
         For Each srSource In listSourceFiles
             ' Image.FromFile keeps the file locked for as long as the image exists.
+            img = Nothing
             img = Image.FromFile(srSource)
+            If img Is Nothing Then Continue For
             ' The key is the file name without ".ico". For example, with folder "C:\App\Ikoni" (12
             ' chars) pos is 14, and for "C:\App\Ikoni\door.ico" (21 chars) the length is 21 - 14 -
             ' 3 = 4, giving "door". Renaming an icon file changes its key.
