@@ -264,7 +264,7 @@ Partial Public Class frmMain
         gstrNotificationText = My.Resources.q101
         NotificationStyle = 1
         Dim frmNotify = New frmNotification
-        If frmNotify.ShowDialog = Windows.Forms.DialogResult.No Then
+        If frmNotify.ShowDialog <> Windows.Forms.DialogResult.Yes Then
             Exit Sub
         Else
             ' Rows.Find needs a primary key on gdtOperators. The delete command is sent only when
@@ -667,8 +667,8 @@ Partial Public Class frmMain
         VisualStyler1.ShowStyleBrowserDialog(My.Resources.SelectStyle, My.Application.Info.DirectoryPath & "\Skins", stSkinChoose)
         VisualStyler1.LoadVisualStyle(stSkinChoose)
         Dim nRow As DataRow = gdtIniFile.Rows.Find("StyleSkin")
-        ' The ini file is rewritten only when the chosen skin path differs from the stored one.
-        If Not stSkinChoose = nRow.Item("Value").ToString Then
+        ' The ini file is rewritten only when a skin was chosen and its path differs from the stored one.
+        If stSkinChoose <> "" AndAlso Not stSkinChoose = nRow.Item("Value").ToString Then
             nRow.Item("Value") = stSkinChoose
             Call subUpdateIniFile()
         End If
