@@ -34,9 +34,11 @@ Public Class frmOperator
         Dim intLen As Integer = strPath.Length + 2
         Dim strFiles As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = FileIO.FileSystem.GetFiles(strPath, FileIO.SearchOption.SearchTopLevelOnly, "*.ico")
         For Each strFile As String In strFiles
-            Dim imgNova As Image = Image.FromFile(strFile)
-            ' Each image is keyed by its file name without the ".ico" extension.
-            Me.ilIkoni.Images.Add(Mid(strFile, intLen, Len(strFile) - intLen - 3), imgNova)
+            Using imgFile As Image = Image.FromFile(strFile)
+                Dim imgNova As Image = New Bitmap(imgFile)
+                ' Each image is keyed by its file name without the ".ico" extension.
+                Me.ilIkoni.Images.Add(Mid(strFile, intLen, Len(strFile) - intLen - 3), imgNova)
+            End Using
         Next
     End Sub
 
@@ -247,10 +249,18 @@ Public Class frmOperator
                     NotificationStyle = 0
                     Dim E1 As New frmNotification : E1.Show()
                 End If
+            Else
+                ' an operator with the same name already exists
+                gimgIcon = My.Resources.Client_Icon_Exclamation
+                gblnNotificationAutomaticallyCloses = False
+                gstrNotificationText = My.Resources.Poraka106
+                NotificationStyle = 3
+                Dim E1 As New frmNotification : E1.Show()
+                Me.ActiveControl = txtName
+                Exit Sub
             End If
 
-            ' A name clash in change mode reaches this line without any notification, and the
-            ' window closes anyway.
+            ' A name clash in change mode shows a notification and keeps the window open.
             Me.Close()
         End If     ' names are checked
     End Sub
