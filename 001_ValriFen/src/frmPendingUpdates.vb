@@ -68,6 +68,7 @@ Public Class frmPendingUpdates
                     glistMessageForServer.Add(53)  'Command Code
 
                     If frmKomunikacija.fnSendCommandToServer Then
+                        dgvPendingUpdates.Rows.Clear()
                         gimgIcon = My.Resources.Client_Icon_Info
                         gblnNotificationAutomaticallyCloses = True
                         gstrNotificationText = My.Resources.RequestSent
