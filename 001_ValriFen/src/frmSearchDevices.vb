@@ -29,6 +29,7 @@ Public Class frmSearchDevices
         ' The node name must parse as an Integer and is sent as four bytes after the two command
         ' bytes.
         glistMessageForServer.AddRange(BitConverter.GetBytes(CInt(frmMain.tvSystem.SelectedNode.Name)))
+        If glistMessageForServer.Count <> 6 Then Exit Sub
         If frmKomunikacija.fnSendCommandToServer() = False Then
             gimgIcon = My.Resources.Client_Icon_Exclamation
             gblnNotificationAutomaticallyCloses = False
