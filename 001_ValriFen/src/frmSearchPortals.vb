@@ -126,7 +126,7 @@ Public Class frmSearchPortals
 
                 Dim byteData() As Byte = fnSerializeAndCompressDATATABLE(dt)
 
-                If IsNothing(byteData) = False Then
+                If IsNothing(byteData) = False AndAlso dt.Rows.Count > 0 Then
 
                     glistMessageForServer.Clear()
                     glistMessageForServer.Add(1)
@@ -170,7 +170,7 @@ Public Class frmSearchPortals
 
     Private Sub txtPort_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPort.LostFocus
         ' Non-numeric text, 0, or anything above 65535 falls back to 8000.
-        If Not IsNumeric(txtPort.Text) OrElse CInt(txtPort.Text) > 65535 Or CInt(txtPort.Text) = 0 Then
+        If Not IsNumeric(txtPort.Text) OrElse CInt(txtPort.Text) > 65535 OrElse CInt(txtPort.Text) = 0 Then
             txtPort.Text = "8000"
         End If
     End Sub
