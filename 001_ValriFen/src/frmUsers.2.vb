@@ -26,9 +26,8 @@ Partial Public Class frmUsers
         ' This undoes the disabling done on load, so the main user tree is usable again once this
         ' form closes.
         frmMain.tvUsers.Enabled = True
-        ' Uninit runs only when at least one portal is listed; otherwise the scanner manager is
-        ' left as is.
-        If glistPortals.Count > 0 Then
+        ' Uninit runs whenever the scanner manager was created on load.
+        If Not IsNothing(ScannerManager) Then
             ufs_res = ScannerManager.Uninit()
         End If
     End Sub
