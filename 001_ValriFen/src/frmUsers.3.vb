@@ -66,7 +66,9 @@ Partial Public Class frmUsers
         Try
             If ofdFoto.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 ' Any failure to load the chosen file is swallowed, and the current photo is kept.
-                subInsertImageToUser(Image.FromFile(ofdFoto.FileName))
+                Using imgSource As Image = Image.FromFile(ofdFoto.FileName)
+                    subInsertImageToUser(imgSource)
+                End Using
             End If
         Catch
         End Try
@@ -481,7 +483,7 @@ Partial Public Class frmUsers
 
     Private Sub txtSiteCode_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSiteCode.Leave
         If txtSiteCode.TextLength = 0 Or Not IsNumeric(txtSiteCode.Text) Then txtSiteCode.Text = "0"
-        If CInt(txtUserCode.Text) > &HFFFF Then txtUserCode.Text = "0"
+        If CInt(txtSiteCode.Text) > &HFFFF Then txtSiteCode.Text = "0"
         txtId.Text = (CUInt(txtSiteCode.Text) * 65536 + CUInt(txtUserCode.Text)).ToString
     End Sub
 
