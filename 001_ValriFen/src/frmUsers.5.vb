@@ -119,7 +119,14 @@ Partial Public Class frmUsers
             Call ReadAndWriteToDevice(True)
 
         Catch ex As Exception
-
+            Dim blnVisible As Boolean = True
+            Call subSetUSBControlsVisibility(blnVisible)
+            gimgIcon = My.Resources.Client_Icon_Exclamation
+            gblnNotificationAutomaticallyCloses = False
+            gstrNotificationText = "btnReadCardID_Click" & vbCrLf & ex.Message
+            NotificationStyle = 3
+            Dim frmNot As New frmNotification
+            frmNot.Show(Me)
         End Try
 
     End Sub
@@ -794,7 +801,7 @@ Partial Public Class frmUsers
                 btnUnsetFoto.Enabled = True
                 btnWebcam.Enabled = True
                 gbTabBiometry.Enabled = True
-                gbUsersGrid.Enabled = True
+                gbUsersGrid.Enabled = False
                 btnFilter.Enabled = False
                 btnClearFilters.Enabled = False
             Case 9
@@ -860,8 +867,8 @@ Partial Public Class frmUsers
             If Clipboard.ContainsImage Then
                 Call subInsertImageToUser(Clipboard.GetImage)
             End If
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
     End Sub
