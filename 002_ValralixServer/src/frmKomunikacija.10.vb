@@ -550,6 +550,7 @@ Partial Public Class frmKomunikacija
                     .Insert(0, 33)
                     .Add(10)
                     glistInData.Clear()
+                    irow = -1
 
                     subSendCommand(5, glistPortals(gintPortalConfig), glistPortals(gintPortalConfig).ResponseTime)
                     If glistInData.Count = 1 Then
@@ -600,7 +601,7 @@ Partial Public Class frmKomunikacija
                     If glistInData.Count = 1 Then
                         If glistInData(0) = 255 Then
                             ' A row loop that ran to the end leaves irow at intRowMax + 1. An Exit
-                            ' For leaves it at or below intRowMax.
+                            ' For leaves it at or below intRowMax, and a rejected header at -1.
                             If irow > intRowMax Then
                                 'wait for init status - maximum 60 seconds
                                 glistInData.Clear()
