@@ -160,7 +160,7 @@ Partial Public Class frmKomunikacija
                 Dim arrListDevices As New List(Of String)
                 ' Each device record is 13 bytes. Bytes 1–3 hold the serial, byte 7 the type
                 ' PCode, and bytes 8 and 9 the version, shown as "8.9".
-                For i = 0 To length - 1 Step 13
+                For i = 0 To length - 13 Step 13
                     Dim stRedBr As String = ""
                     For Each aRowRType As DataRow In gdtRType.Select("PCode = " & arrResponse(i + 7).ToString)
                         stRedBr &= aRowRType("Name").ToString & vbNewLine
