@@ -53,6 +53,7 @@ Partial Public Class frmKomunikacija
                         stPortalReconected = glistPortals(i)
                         Try
                             For j = 0 To ListEndPoints.Count - 1
+                                If j > 0 Then stPortalReconected.TCP_Client.Close()
                                 stPortalReconected.TCP_Client = New System.Net.Sockets.TcpClient()
                                 stPortalReconected.TCP_Client.ExclusiveAddressUse = False
                                 Dim localEP As New System.Net.IPEndPoint(ListEndPoints(j), 0)
@@ -214,8 +215,8 @@ Partial Public Class frmKomunikacija
             End If
         End If
 
-        If Now.Ticks - lngCycle_CheckPortals > Me.lngCycle_CheckPortalsCounter Then
-            lngPullingCycleCounter = Now.Ticks
+        If Now.Ticks - Me.lngCycle_CheckPortalsCounter > lngCycle_CheckPortals Then
+            lngCycle_CheckPortalsCounter = Now.Ticks
             If gdtReaders.Rows.Count > 0 Then
                 subCheckPortalsOnlineStatus()
             End If
