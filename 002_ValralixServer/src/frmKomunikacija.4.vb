@@ -184,6 +184,7 @@ Partial Public Class frmKomunikacija
                 modVarijabli.glistMessageForClient.AddRange(BitConverter.GetBytes(modVarijabli.gintClientWhoSentCommand_Operator))
                 modVarijabli.glistMessageForClient.AddRange(BitConverter.GetBytes(intPortalX))
                 subSendEventToClient(intClient)
+                Exit Sub
             End If
             modVarijabli.glistMessageForClient.Clear()
             modVarijabli.glistMessageForClient.Add(1)
@@ -343,6 +344,11 @@ Partial Public Class frmKomunikacija
                 subSendEventToClient(intClient)
             End If
         Catch ex As Exception
+            modVarijabli.glistMessageForClient.Clear()
+            modVarijabli.glistMessageForClient.Add(1)
+            modVarijabli.glistMessageForClient.Add(45)
+            modVarijabli.glistMessageForClient.AddRange(BitConverter.GetBytes(modVarijabli.gintClientWhoSentCommand_Operator))
+            subSendEventToClient(intClient)
         End Try
     End Sub
 
@@ -354,10 +360,11 @@ Partial Public Class frmKomunikacija
             Array.ConstrainedCopy(modVarijabli.garrCommandFromClient, 6, arrData, 0, arrData.Length)
             Dim dtSettings As DataTable = modFunkcii.fnDeSerializeAndDeCompressDATATABLE(arrData)
             If Not IsNothing(dtSettings) Then
+                Dim udpSetup As UdpClient = Nothing
                 Try
                     Dim ipPortal As IPAddress = IPAddress.Parse(dtSettings.Rows(0)("IP").ToString())
                     Dim epPortal As New IPEndPoint(ipPortal, CInt(dtSettings.Rows(0)("SetupPort")))
-                    Dim udpSetup As New UdpClient
+                    udpSetup = New UdpClient
                     udpSetup.MulticastLoopback = True
                     Dim lstSend As New List(Of Byte)
                     Dim arrRead() As Byte = {82, 69, 65, 68, 63}
@@ -394,6 +401,7 @@ Partial Public Class frmKomunikacija
                     End If
                     udpSetup.Close()
                 Catch ex As Exception
+                    If Not IsNothing(udpSetup) Then udpSetup.Close()
                     modVarijabli.glistMessageForClient.Clear()
                     modVarijabli.glistMessageForClient.Add(1)
                     modVarijabli.glistMessageForClient.Add(46)
@@ -407,6 +415,7 @@ Partial Public Class frmKomunikacija
     End Sub
 
     Private Sub subSendPortalSettings(intClient As Integer)
+        Dim udpSetup As UdpClient = Nothing
         Try
             Dim i As Integer = BitConverter.ToInt32(modVarijabli.garrCommandFromClient, 2)
             Dim intAvailable As Integer
@@ -416,7 +425,7 @@ Partial Public Class frmKomunikacija
             If Not IsNothing(dtSettings) Then
                 Dim ipPortal As IPAddress = IPAddress.Parse(dtSettings.Rows(0)("IP").ToString())
                 Dim epPortal As New IPEndPoint(ipPortal, CInt(dtSettings.Rows(0)("SetupPort")))
-                Dim udpSetup As New UdpClient
+                udpSetup = New UdpClient
                 udpSetup.DontFragment = True
                 Dim arrSettings() As Byte = DirectCast(dtSettings.Rows(0)("Data"), Byte())
                 udpSetup.Send(arrSettings, arrSettings.Length, epPortal)
@@ -445,6 +454,13 @@ Partial Public Class frmKomunikacija
                 udpSetup.Close()
             End If
         Catch ex As Exception
+            If Not IsNothing(udpSetup) Then udpSetup.Close()
+            modVarijabli.glistMessageForClient.Clear()
+            modVarijabli.glistMessageForClient.Add(1)
+            modVarijabli.glistMessageForClient.Add(47)
+            modVarijabli.glistMessageForClient.AddRange(BitConverter.GetBytes(modVarijabli.gintClientWhoSentCommand_Operator))
+            modVarijabli.glistMessageForClient.Add(1)
+            subSendEventToClient(intClient)
         End Try
     End Sub
 End Class
