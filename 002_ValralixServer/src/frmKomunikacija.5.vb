@@ -393,6 +393,9 @@ Partial Public Class frmKomunikacija
                                     subSendEventToAllClients()
                                 End With
                             End If
+                        Else
+                            'vekje postoi vo tabelata nema da go dodade
+                            subSendErrorMessageToClient(intClientNowLoop, 115, 252)
                         End If
                     End If
 
@@ -440,7 +443,7 @@ Partial Public Class frmKomunikacija
                     subWriteSistemEvent(0, 90005, glistClients(intClientNowLoop).Operrator, "", glistClients(intClientNowLoop).OperatorName)
             End Select
         Catch ex As Exception
-
+            subSendErrorMessageToClient(intClientNowLoop, 115, 253)
         End Try
     End Sub
 
