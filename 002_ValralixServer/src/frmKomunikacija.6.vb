@@ -188,7 +188,7 @@ Partial Public Class frmKomunikacija
             End Select
 
         Catch ex As Exception
-
+            subSendErrorMessageToClient(intClient, garrCommandFromClient(0), &HFD)
         End Try
 
     End Sub
