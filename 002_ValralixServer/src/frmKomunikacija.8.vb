@@ -19,9 +19,9 @@ Partial Public Class frmKomunikacija
 
     Friend Sub subConfigure_Readers(ByVal intClient As Integer, ByRef rowR As DataRow)
 
-        ' Any statement that throws is skipped and the next one runs, so a failing row read or Add
-        ' leaves that byte out and the frame is still sent, shorter by that byte.
-        On Error Resume Next
+        ' Any statement that throws ends the configuration at that point, so a failing row read or
+        ' Add stops before the frame being built is sent.
+        On Error GoTo ErrConfigure
 
         gintPortal = rowR.Item("Portal")
         ' FindIndex passes its predicate only each portal item, so gintPortal is set first. If no
@@ -353,7 +353,7 @@ Partial Public Class frmKomunikacija
                     ' The Wiegand format bytes come from the gdtWiegand row whose key is WType.
                     ' Its Data text is split on commas and each item goes through
                     ' ConvertStringToByte. Rows.Find needs a primary key on gdtWiegand. If no row
-                    ' matches, this statement fails and the frame goes out without format bytes.
+                    ' matches, this statement fails and the Wiegand frame is not sent.
                     glistMessage.AddRange(Array.ConvertAll(Split(gdtWiegand.Rows.Find(CInt(rowR.Item("WType"))).Item("Data").ToString, ",", , CompareMethod.Binary), New Converter(Of String, Byte)(AddressOf ConvertStringToByte)))
 
                     .AddRange(fnCRC_EWS(glistMessage))
@@ -389,6 +389,9 @@ Partial Public Class frmKomunikacija
             End With
         End If
 
+        Exit Sub
+ErrConfigure:
+        Exit Sub
     End Sub
 
     ''' <summary>
