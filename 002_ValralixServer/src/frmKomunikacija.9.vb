@@ -309,6 +309,8 @@ Partial Public Class frmKomunikacija
                 ' A reader on a disconnected portal reports False without anything being sent.
                 Return False
             End If
+        Else
+            Return False
         End If
         Return True
     End Function
@@ -390,6 +392,8 @@ Partial Public Class frmKomunikacija
             Else
                 Return False
             End If
+        Else
+            Return False
         End If
         Return True
     End Function
@@ -423,6 +427,10 @@ Partial Public Class frmKomunikacija
                 intNumberOfUsers = 0
                 gintPortal = CInt(rowReader("Portal"))
                 gintPortalConfig = glistPortals.FindIndex(AddressOf FindPortalBy_RedBr)
+                If gintPortalConfig < 0 Then
+                    intNumberOfUsers = Integer.MaxValue
+                    Continue For
+                End If
                 If fnIsBiometryDigitalPersona(t) Then
                     With glistMessage
                         .Clear()
