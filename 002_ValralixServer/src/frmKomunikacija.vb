@@ -430,6 +430,8 @@ Partial Public Class frmKomunikacija
 
                                 Try
 
+                                    If Not IsNothing(.TCP_Client) Then .TCP_Client.Close()
+
                                     .TCP_Client = New TcpClient
 
                                     .TCP_Client.ExclusiveAddressUse = False
