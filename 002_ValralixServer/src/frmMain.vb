@@ -40,7 +40,7 @@ Public Class frmMain
                 If frmKomunikacija.listPendingUpdates.Count = 0 Then 'taskovi
                     If System.IO.File.Exists(strTasksPath) Then System.IO.File.Delete(strTasksPath)
                 Else
-                    Using fileStreamTaskRead As New System.IO.FileStream(strTasksPath, IO.FileMode.OpenOrCreate)
+                    Using fileStreamTaskRead As New System.IO.FileStream(strTasksPath, IO.FileMode.Create)
                         binaryFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
                         ' Whatever reads Tasks.tsk back needs the same list and item types.
                         binaryFormatter.Serialize(fileStreamTaskRead, frmKomunikacija.listPendingUpdates)
@@ -200,6 +200,7 @@ Public Class frmMain
             Return False
 
         Finally
+            If inforReadStream IsNot Nothing Then inforReadStream.Close()
             inforReadStream = Nothing
             listReaders = Nothing
 
