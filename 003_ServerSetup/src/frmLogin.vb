@@ -69,7 +69,7 @@ Public Class frmLogin
     For Each rShow As DataRow In dtOperators.Rows
       listOperator.Items.Add(rShow("Name"))
     Next
-    listOperator.SelectedItem = listOperator.Items.Item(0)
+    If listOperator.Items.Count > 0 Then listOperator.SelectedItem = listOperator.Items.Item(0)
     Me.ActiveControl = listOperator
 
   End Sub
