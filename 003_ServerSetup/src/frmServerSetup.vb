@@ -75,8 +75,8 @@ Public Class frmServerSetup
         btnTestConnection.Enabled = False
         Me.Cursor = Cursors.WaitCursor
 
+        Dim strDBType As String = gstrDBType
         Try
-            Dim strDBType As String = gstrDBType
             ' Set to "SQL" so the shared helpers build SQL objects even while the saved type is
             ' Access. The saved type is put back once the adapter exists.
             gstrDBType = "SQL"
@@ -101,10 +101,13 @@ Public Class frmServerSetup
                 "END; EXEC sp_changedbowner 'PROSLogin'"
 
                 gsqlConnection.Open()
-                sqlCmd = New SqlCommand(strSQLUserdbCreate, gsqlConnection)
-                sqlCmd.CommandType = CommandType.Text
-                sqlCmd.ExecuteScalar()
-                gsqlConnection.Close()
+                Try
+                    sqlCmd = New SqlCommand(strSQLUserdbCreate, gsqlConnection)
+                    sqlCmd.CommandType = CommandType.Text
+                    sqlCmd.ExecuteScalar()
+                Finally
+                    gsqlConnection.Close()
+                End Try
 
                 setirajConnectionStringParametri(True)
                 subSetirajConnectionString()
@@ -132,6 +135,7 @@ Public Class frmServerSetup
             End If
 
         Catch ex As Exception
+            gstrDBType = strDBType
             MessageBox.Show("Connection FAILED!" & vbNewLine & ex.ToString, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         btnTestConnection.Enabled = True
@@ -304,7 +308,12 @@ Public Class frmServerSetup
         ' This call only copies the port boxes into gdtSistem.
         fnServerPortsNeedUpdate()
         ' Settings are always saved through gaccdaSistem, whatever database type was chosen.
+        Err.Clear()
         gaccdaSistem.Update(gdtSistem)
+        If Err.Number <> 0 Then
+            MsgBox("Settings are not saved!" & vbNewLine & Err.Description, MsgBoxStyle.Exclamation)
+            Exit Sub
+        End If
 
         ResetTablesUpdateTimes()
 
