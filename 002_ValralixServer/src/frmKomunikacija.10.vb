@@ -377,7 +377,7 @@ Partial Public Class frmKomunikacija
                     IO.File.Delete(strFile)
                 End If
             Else
-                Using fileOutput As New FileStream(strFile, FileMode.OpenOrCreate)
+                Using fileOutput As New FileStream(strFile, FileMode.Create)
                     Dim formatter As New BinaryFormatter
                     formatter.Serialize(fileOutput, listPendingUpdates)
                 End Using
