@@ -149,7 +149,12 @@ Public Class AdminTests
         Assert.True(fnWaitFor(Function() fnNode("Operators", "Guard2") IsNot Nothing))
         Assert.Equal("pw2", srv.fnDb("SELECT Lozinka FROM Operators WHERE Name = 'Guard2'"))
 
+        ' the question closed rather than answered deletes nothing
         frmM.tvUsers.SelectedNode = fnNode("Operators", "Guard2")
+        subAnswerNotice(DialogResult.Cancel)
+        frmM.tsmiDeleteOperator.PerformClick()
+        Assert.False(fnWaitFor(Function() fnNode("Operators", "Guard2") Is Nothing, 3))
+
         subAnswerNotice(DialogResult.Yes)
         frmM.tsmiDeleteOperator.PerformClick()
         Assert.True(fnWaitFor(Function() fnNode("Operators", "Guard2") Is Nothing))

@@ -80,6 +80,7 @@ Public Class ClientSession
         Select Case If(queueAnswers.Count > 0, queueAnswers.Dequeue, DialogResult.None)
             Case DialogResult.Yes : frm.btnYes.PerformClick()
             Case DialogResult.OK : frm.btnOK.PerformClick()
+            Case DialogResult.Cancel : frm.Close()
             Case Else : If frm.btnOK.Visible Then frm.btnOK.PerformClick() Else frm.btnNo.PerformClick()
         End Select
     End Sub
@@ -240,6 +241,11 @@ Public Class ClientTests
         Assert.Equal({"Language", "StyleSkin", "StyleShadow", "UseCache"}, ds.Tables("Parameter").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Name"))).ToArray)
         Dim dtServers As DataTable = Clt.fnDeSerializeAndDeCompressDATATABLE(IO.File.ReadAllBytes(fnPath("srv.txt")))
         Assert.Equal({Clt.My.Resources.Local, "127.0.0.1", "64321", "True", "Admin", "admin", "True"}, dtServers.Rows(0).ItemArray.Select(Function(o) CStr(o)).ToArray)
+
+        ' a damaged server list is written again with the local server
+        IO.File.WriteAllBytes(fnPath("srv.txt"), {1, 2, 3})
+        subRunStartup()
+        Assert.Equal(Clt.My.Resources.Local, Clt.fnDeSerializeAndDeCompressDATATABLE(IO.File.ReadAllBytes(fnPath("srv.txt"))).Rows(0)("Name"))
     End Sub
 
     <Fact>
@@ -319,6 +325,18 @@ Public Class ClientTests
             tmr.Start()
             frmM.tsmiStyle.PerformClick()
             Assert.EndsWith("Test Style.vssf", frmM.VisualStyler1.VisualStyle)
+            Assert.Contains("Test Style.vssf", IO.File.ReadAllText(fnPath("inifile.xml")))
+
+            ' the browser cancelled keeps the stored skin
+            Dim tmrCancel As New Timer With {.Interval = 100}
+            AddHandler tmrCancel.Tick, Sub()
+                                           Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = Clt.My.Resources.SelectStyle)
+                                           If IsNothing(frm) Then Exit Sub
+                                           tmrCancel.Stop()
+                                           frm.DialogResult = DialogResult.Cancel
+                                       End Sub
+            tmrCancel.Start()
+            frmM.tsmiStyle.PerformClick()
             Assert.Contains("Test Style.vssf", IO.File.ReadAllText(fnPath("inifile.xml")))
         Finally
             If blnMadeSkins Then IO.Directory.Delete(fnPath("Skins"), True) Else IO.File.Delete(fnPath("Skins/Test Style.vssf"))

@@ -156,6 +156,22 @@ Partial Public Class ServerTests
                     End Sub)
     End Sub
 
+    ' a portal that still has readers: the server refuses its delete (253) and tells no client that it is gone
+    <Fact>
+    Public Sub APortalWithReadersIsNotDeletedByTheServer()
+        subAsClient(Sub(s, k)
+                        subSend(s, fnCommand(1, 3, PORTAL), k)
+                        fnReply(s, k, {1, 253})
+                        subSend(s, {1, 59}, k)
+                        Dim arrIn() As Byte
+                        Do
+                            arrIn = fnReceive(s, k)
+                            Assert.False(arrIn.Take(2).SequenceEqual({CByte(1), CByte(3)}))
+                        Loop Until arrIn.Take(2).SequenceEqual({CByte(1), CByte(34)})
+                        Assert.True(fnPortalConnected())
+                    End Sub)
+    End Sub
+
     ' the stand-in stopped: 33 (offline) to the clients; started again: reconnected, 32 (online)
     <Fact>
     Public Sub PortalGoesOfflineAndComesBackOnline()
