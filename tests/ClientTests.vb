@@ -537,8 +537,14 @@ Public Class ClientServerTests
         psi.EnvironmentVariables("TMPDIR") = strTmp
         Dim prc As Process = Process.Start(psi)
         Try
-            ' the title names the database type once the client is logged in
-            Dim strWindow As String = fnXdotool("search --sync --name "" - Access - """)
+            ' the title names the database type once the client is logged in; a search that meets a window
+            ' closing meanwhile ends with BadWindow and finds nothing, so it is made again
+            Dim strWindow As String = ""
+            Dim tEnd As Date = Now.AddSeconds(60)
+            Do While strWindow = "" AndAlso Now < tEnd
+                Threading.Thread.Sleep(500)
+                strWindow = fnXdotool("search --name "" - Access - """).Split({vbLf}, StringSplitOptions.None)(0)
+            Loop
             Threading.Thread.Sleep(2000)
             fnXdotool("mousemove --window " & strWindow & " 40 14 click 1 sleep 1 mousemove --window " & strWindow & " 60 38 click 1")
             Assert.True(prc.WaitForExit(20000))
