@@ -216,11 +216,11 @@ Partial Public Class frmUsers
     End Sub
 
     Private Sub dgvUsers_RowsAdded(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewRowsAddedEventArgs) Handles dgvUsers.RowsAdded
-        If blnFormLoaded Then subButtonsVisibility(9)
+        If blnFormLoaded Then subButtonsVisibility(stButtonPressed.dgvUsersRowsAddedOrRemoved)
     End Sub
 
     Private Sub dgvUsers_RowsRemoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles dgvUsers.RowsRemoved
-        If blnFormLoaded Then subButtonsVisibility(9)
+        If blnFormLoaded Then subButtonsVisibility(stButtonPressed.dgvUsersRowsAddedOrRemoved)
     End Sub
 
 #End Region
@@ -240,7 +240,7 @@ Partial Public Class frmUsers
                     Case "USBDeskReader_" & CByte(5)
                         btnCancel.Visible = False
                     Case Else
-                        subButtonsVisibility(3)
+                        subButtonsVisibility(stButtonPressed.Cancel)
                         subSetUSBControlsEnabled(True)
                 End Select
             Case False
@@ -250,7 +250,7 @@ Partial Public Class frmUsers
                 ElseIf btnChange.Text = My.Resources.Save Then
                     btnChange.Text = My.Resources.Edit
                 End If
-                subButtonsVisibility(3)
+                subButtonsVisibility(stButtonPressed.Cancel)
                 ' Resetting the qualities and reloading the selected row throws away any unsaved
                 ' edits. CellEnter does not use its arguments, so it can be called with Nothing.
                 For X = 0 To 9 : arrFingersQuality(X) = 0 : Next
@@ -330,7 +330,7 @@ Partial Public Class frmUsers
 
         Select Case tvEnroll.SelectedNode.Name
             Case "BioDesk"
-                subButtonsVisibility(7)
+                subButtonsVisibility(stButtonPressed.EnrollFinger)
                 ufs_res = Scanner.ClearCaptureImageBuffer()
                 ufs_res = Scanner.CaptureSingleImage()
 
@@ -356,7 +356,7 @@ Partial Public Class frmUsers
                             End With
                     End Select
                 End If
-                subButtonsVisibility(8)
+                subButtonsVisibility(stButtonPressed.EnrollFingerFinished)
             Case "USBDeskReader_" & CByte(5)
                 subEnrollFingerFromUSBDeskReader(CByte(5))
             Case "USBDeskReader_" & CByte(4)
@@ -374,7 +374,7 @@ Partial Public Class frmUsers
                     Exit Sub
                 End If
 
-                subButtonsVisibility(7)
+                subButtonsVisibility(stButtonPressed.EnrollFinger)
 
                 ' For networked readers, the node name is the reader's key in gdtReaders and the
                 ' parent node name is another integer. Both must parse as Integer.

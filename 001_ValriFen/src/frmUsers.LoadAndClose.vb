@@ -187,7 +187,7 @@ Partial Public Class frmUsers
 
         subLoadUsers()
 
-        Call subButtonsVisibility(0)
+        Call subButtonsVisibility(stButtonPressed.formLoad)
 
         ' The title shows visible rows over all users, for example "… 12 / 40".
         Me.Text = My.Resources.UsersTitle & dgvUsers.Rows.Count.ToString & " / " & gdtUsers.Rows.Count.ToString

@@ -37,11 +37,11 @@ Partial Public Class frmUsers
 
             ' Set before the send, so the value already identifies this request while
             ' ReadAndWriteToDevice runs.
-            intUserCommand = 6
+            intUserCommand = UserCommand.FormatCard
 
             outputReportBuffer(1) = &HED
             outputReportBuffer(2) = 5
-            outputReportBuffer(3) = 15
+            outputReportBuffer(3) = USBcommand.FormatCard
             outputReportBuffer(4) = &HFF
             outputReportBuffer(5) = 0
             Call ReadAndWriteToDevice(True)
@@ -74,11 +74,11 @@ Partial Public Class frmUsers
             tmrUSB.Interval = 20000
             tmrUSB.Enabled = True
 
-            intUserCommand = 9
+            intUserCommand = UserCommand.Uninstall_FOC
 
             outputReportBuffer(1) = &HED
             outputReportBuffer(2) = 12
-            outputReportBuffer(3) = 14
+            outputReportBuffer(3) = USBcommand.Uninstal_FOC
             outputReportBuffer(4) = 1
             outputReportBuffer(5) = &H60
             outputReportBuffer(6) = &HFF
@@ -109,10 +109,10 @@ Partial Public Class frmUsers
             Dim blnTemp As Boolean = False
             Call subSetUSBControlsVisibility(blnTemp)
 
-            intUserCommand = 1
+            intUserCommand = UserCommand.GetCardID
             outputReportBuffer(1) = 1
             outputReportBuffer(2) = 6
-            outputReportBuffer(3) = 7
+            outputReportBuffer(3) = USBcommand.GetCard
             outputReportBuffer(4) = bytType
             outputReportBuffer(5) = 0
             outputReportBuffer(6) = CalcChecksum(outputReportBuffer(2) - 1, outputReportBuffer)
@@ -144,7 +144,7 @@ Partial Public Class frmUsers
             TemplateForCard = arrFingers(intTemp)
             If TemplateForCard.Count = MAX_TEMPLATE_SIZE Then
 
-                intUserCommand = 3
+                intUserCommand = UserCommand.WriteFinger_CheckID
 
                 Dim blnTemp As Boolean
 
@@ -160,7 +160,7 @@ Partial Public Class frmUsers
 
                 outputReportBuffer(1) = 1
                 outputReportBuffer(2) = 6
-                outputReportBuffer(3) = 7
+                outputReportBuffer(3) = USBcommand.GetCard
                 outputReportBuffer(4) = 3
                 outputReportBuffer(5) = 0
                 ' Fixed value equal to CalcChecksum over bytes 1 to 5: 1+6+7+3+0 = 17 = &H11. Any
@@ -191,10 +191,10 @@ Partial Public Class frmUsers
 
         frmCardDetails = New frmCardDetailsUSB
 
-        intUserCommand = 4
+        intUserCommand = UserCommand.GetCardDetails_ID
         outputReportBuffer(1) = 1
         outputReportBuffer(2) = 6
-        outputReportBuffer(3) = 7
+        outputReportBuffer(3) = USBcommand.GetCard
         outputReportBuffer(4) = bytType
         outputReportBuffer(5) = 0
         outputReportBuffer(6) = CalcChecksum(outputReportBuffer(2) - 1, outputReportBuffer)
@@ -209,7 +209,7 @@ Partial Public Class frmUsers
         Try
 
             ' State 7 locks the rest of the form during enrollment.
-            subButtonsVisibility(7)
+            subButtonsVisibility(stButtonPressed.EnrollFinger)
 
             Dim blnTemp As Boolean
             blnTemp = False
@@ -222,10 +222,10 @@ Partial Public Class frmUsers
             tmrUSB.Interval = 31000
             tmrUSB.Enabled = True
 
-            intUserCommand = 7
+            intUserCommand = UserCommand.EnrollFinger
             outputReportBuffer(1) = 1
             outputReportBuffer(2) = 6
-            outputReportBuffer(3) = &H20
+            outputReportBuffer(3) = USBcommand.GetTemplateBySwipe
             outputReportBuffer(4) = 0
             outputReportBuffer(5) = 0
             outputReportBuffer(6) = CalcChecksum(outputReportBuffer(2) - 1, outputReportBuffer)
@@ -243,10 +243,10 @@ Partial Public Class frmUsers
 
     Private Sub subCancelEnroll()
 
-        intUserCommand = 8
+        intUserCommand = UserCommand.CancelEnroll
         outputReportBuffer(1) = 5
         outputReportBuffer(2) = 4
-        outputReportBuffer(3) = 8
+        outputReportBuffer(3) = USBcommand.CancellAllJobs
         ' Equals the sum of bytes 1 to 3 (5+4+8 = 17), the slot where CalcChecksum would place its
         ' result for a length of 4.
         outputReportBuffer(4) = 17
@@ -632,7 +632,7 @@ Partial Public Class frmUsers
                         Select Case tmrEnroll.Tag.ToString
                             Case "0"
                                 lblTime.Visible = False
-                                subButtonsVisibility(8)
+                                subButtonsVisibility(stButtonPressed.EnrollFingerFinished)
                                 ' State 8 may show Change through PreviousState, so while a user
                                 ' is being added Change and Delete are hidden again.
                                 If blnAddingUser Then
@@ -648,11 +648,11 @@ Partial Public Class frmUsers
                                 lblTime.Text = tmrEnroll.Tag.ToString
                                 lblTime.Refresh()
                         End Select
-                    ' Any tag other than "Started" means subButtonsVisibility(3) set "Stopped"
+                    ' Any tag other than "Started" means subButtonsVisibility(stButtonPressed.Cancel) set "Stopped"
                     ' during the count. The countdown then ends early and Cancel stays available.
                     Case Else
                         lblTime.Visible = False
-                        subButtonsVisibility(8)
+                        subButtonsVisibility(stButtonPressed.EnrollFingerFinished)
                         If blnAddingUser Then
                             btnChange.Visible = False
                             btnDelete.Visible = False
@@ -680,7 +680,7 @@ Partial Public Class frmUsers
         On Error Resume Next
 
         Select Case ButtonPressed
-            Case 0
+            Case stButtonPressed.formLoad
                 btnNew.Visible = True
                 btnCancel.Visible = False
                 btnChange.Visible = dgvUsers.RowCount > 0
@@ -694,7 +694,7 @@ Partial Public Class frmUsers
                 gbUsersGrid.Enabled = True
                 btnFilter.Enabled = True
                 btnClearFilters.Enabled = (btnFilter.ForeColor = Color.Red)
-            Case 1
+            Case stButtonPressed.NewUser
                 PreviousState = ButtonPressed
                 btnCancel.Visible = True
                 btnChange.Visible = False
@@ -708,7 +708,7 @@ Partial Public Class frmUsers
                 gbUsersGrid.Enabled = False
                 btnFilter.Enabled = False
                 btnClearFilters.Enabled = False
-            Case 2
+            Case stButtonPressed.SaveNewUser
                 btnCancel.Visible = False
                 btnChange.Visible = dgvUsers.RowCount > 0
                 btnDelete.Visible = dgvUsers.RowCount > 0
@@ -721,7 +721,7 @@ Partial Public Class frmUsers
                 gbUsersGrid.Enabled = True
                 btnFilter.Enabled = True
                 btnClearFilters.Enabled = (btnFilter.ForeColor = Color.Red)
-            Case 4
+            Case stButtonPressed.EditExistingUser
                 PreviousState = ButtonPressed
                 btnNew.Visible = False
                 btnCancel.Visible = True
@@ -735,7 +735,7 @@ Partial Public Class frmUsers
                 gbUsersGrid.Enabled = False
                 btnFilter.Enabled = False
                 btnClearFilters.Enabled = False
-            Case 5
+            Case stButtonPressed.SaveExistingUser
                 btnNew.Visible = True
                 btnCancel.Visible = False
                 btnDelete.Visible = dgvUsers.RowCount > 0
@@ -748,15 +748,15 @@ Partial Public Class frmUsers
                 gbUsersGrid.Enabled = True
                 btnFilter.Enabled = True
                 btnClearFilters.Enabled = (btnFilter.ForeColor = Color.Red)
-            Case 6
+            Case stButtonPressed.DeleteUser
                 btnDelete.Visible = dgvUsers.RowCount > 0
-            Case 3
+            Case stButtonPressed.Cancel
                 Select Case lblTime.Visible
                     ' blnTemp is True, so this branch runs while the enrollment countdown is
                     ' visible. It only stops the countdown instead of leaving edit mode.
                     Case blnTemp
                         lblTime.Tag = "Stopped"
-                        subButtonsVisibility(8)
+                        subButtonsVisibility(stButtonPressed.EnrollFingerFinished)
                     Case Else
                         btnCancel.Visible = False
                         btnNew.Visible = True
@@ -772,7 +772,7 @@ Partial Public Class frmUsers
                         btnFilter.Enabled = True
                         btnClearFilters.Enabled = (btnFilter.ForeColor = Color.Red)
                 End Select
-            Case 7
+            Case stButtonPressed.EnrollFinger
                 btnNew.Visible = False
                 btnChange.Visible = False
                 gbParameters.Enabled = False
@@ -784,7 +784,7 @@ Partial Public Class frmUsers
                 gbUsersGrid.Enabled = False
                 btnFilter.Enabled = False
                 btnClearFilters.Enabled = False
-            Case 8
+            Case stButtonPressed.EnrollFingerFinished
                 ' PreviousState is set only by state 1 (new) and state 4 (change), so this
                 ' restores the button that started the edit.
                 Select Case PreviousState
@@ -804,7 +804,7 @@ Partial Public Class frmUsers
                 gbUsersGrid.Enabled = False
                 btnFilter.Enabled = False
                 btnClearFilters.Enabled = False
-            Case 9
+            Case stButtonPressed.dgvUsersRowsAddedOrRemoved
                 If Not btnCancel.Visible Then
                     btnDelete.Visible = dgvUsers.RowCount > 0
                     btnChange.Visible = dgvUsers.RowCount > 0

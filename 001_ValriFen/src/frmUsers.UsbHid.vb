@@ -91,25 +91,25 @@ Partial Public Class frmUsers
                     ' sent. Set intUserCommand before calling ReadAndWriteToDevice, or the reply
                     ' goes to the wrong handler.
                     Select Case intUserCommand
-                        Case 0
+                        Case UserCommand.GetProduct
                             subObrabotiUSB_GetProduct(bytesInput)
-                        Case 1
+                        Case UserCommand.GetCardID
                             subObrabotiUSB_GetCardID(bytesInput)
-                        Case 2
+                        Case UserCommand.WriteFinger
                             subObrabotiUSB_WriteFinger(bytesInput)
-                        Case 3
+                        Case UserCommand.WriteFinger_CheckID
                             subObrabotiUSB_WriteFinger_CheckID(bytesInput)
-                        Case 4
+                        Case UserCommand.GetCardDetails_ID
                             subObrabotiUSB_GetCardDetails_ID(bytesInput)
-                        Case 5
+                        Case UserCommand.GetCardDetails_ReadFingers
                             subObrabotiUSB_GetCardDetails_ReadFingers(bytesInput)
-                        Case 6
+                        Case UserCommand.FormatCard
                             subObrabotiUSB_FormatCard(bytesInput)
-                        Case 9
+                        Case UserCommand.Uninstall_FOC
                             subObrabotiUSB_Uninstall_FOC(bytesInput)
-                        Case 7
+                        Case UserCommand.EnrollFinger
                             subObrabotiUSB_EnrollFinger(bytesInput)
-                        Case 8
+                        Case UserCommand.CancelEnroll
                             subObrabotiUSB_CancelEnroll(bytesInput)
                     End Select
                 Case "EnableCmdOnce"
@@ -243,7 +243,7 @@ Partial Public Class frmUsers
                         intFingerX += 1
                         outputReportBuffer(1) = intFingerX
                         outputReportBuffer(2) = 54
-                        outputReportBuffer(3) = 9
+                        outputReportBuffer(3) = USBcommand.WriteFinger
                         outputReportBuffer(4) = intPrstForCard
                         outputReportBuffer(5) = intFingerX
                         For X = 0 To 47
@@ -293,11 +293,11 @@ Partial Public Class frmUsers
                     If strLastCardID = strUserID Then
                         ' Replies to the block writes must reach subObrabotiUSB_WriteFinger, so
                         ' the command is switched before block 0 is sent.
-                        intUserCommand = 2
+                        intUserCommand = UserCommand.WriteFinger
                         intFingerX = 0
                         outputReportBuffer(1) = intFingerX
                         outputReportBuffer(2) = 54
-                        outputReportBuffer(3) = 9
+                        outputReportBuffer(3) = USBcommand.WriteFinger
                         outputReportBuffer(4) = intPrstForCard
                         outputReportBuffer(5) = intFingerX
                         For X = 0 To 47
@@ -342,11 +342,11 @@ Partial Public Class frmUsers
                     ' When byte 4 is 2, finger slots 1 and 2 are read before the details are
                     ' shown. Otherwise the details are shown at once.
                     If bytesInput(4) = 2 Then
-                        intUserCommand = 5
+                        intUserCommand = UserCommand.GetCardDetails_ReadFingers
                         intFingerX = 1
                         outputReportBuffer(1) = 253
                         outputReportBuffer(2) = 6
-                        outputReportBuffer(3) = 10
+                        outputReportBuffer(3) = USBcommand.ReadFinger
                         outputReportBuffer(4) = intFingerX
                         outputReportBuffer(5) = 0
                         ' CalcChecksum gets 5, one less than the value in byte 2.
@@ -377,11 +377,11 @@ Partial Public Class frmUsers
                     If bytesInput(2) = 54 Then
                         Call subSetCardDetails_Fingers(bytesInput, intFingerX)
                     End If
-                    intUserCommand = 5
+                    intUserCommand = UserCommand.GetCardDetails_ReadFingers
                     intFingerX = 2
                     outputReportBuffer(1) = 253
                     outputReportBuffer(2) = 6
-                    outputReportBuffer(3) = 10
+                    outputReportBuffer(3) = USBcommand.ReadFinger
                     outputReportBuffer(4) = intFingerX
                     outputReportBuffer(5) = 0
                     outputReportBuffer(6) = CalcChecksum(outputReportBuffer(2) - 1, outputReportBuffer)
@@ -488,10 +488,10 @@ Partial Public Class frmUsers
                             tmrUSB.Interval = 3000
                             tmrUSB.Enabled = True
 
-                            intUserCommand = 7
+                            intUserCommand = UserCommand.EnrollFinger
                             outputReportBuffer(1) = 1
                             outputReportBuffer(2) = 6
-                            outputReportBuffer(3) = 32
+                            outputReportBuffer(3) = USBcommand.GetTemplateBySwipe
                             outputReportBuffer(4) = 0
                             outputReportBuffer(5) = bytesInput(5) + 1
                             outputReportBuffer(6) = CalcChecksum(outputReportBuffer(2) - 1, outputReportBuffer)
@@ -503,7 +503,7 @@ Partial Public Class frmUsers
                             Dim lblFX As Label = Me.Controls.Find("lblF" & intFinger.ToString, True).OfType(Of Label).First
                             lblFX.Text = bytesInput(4).ToString
                             lblFX.ImageKey = "FingerON"
-                            Call subButtonsVisibility(8)
+                            Call subButtonsVisibility(stButtonPressed.EnrollFingerFinished)
                             Call subSetUSBControlsEnabled(True)
                         End If
                     End If
@@ -515,14 +515,14 @@ Partial Public Class frmUsers
                     ' A one-byte array marks the slot as having no template, unlike the 384-byte
                     ' buffer of an enrolled finger.
                     arrFingers(intFinger) = (New Byte(0) {})
-                    Call subButtonsVisibility(8)
+                    Call subButtonsVisibility(stButtonPressed.EnrollFingerFinished)
                 Case Else
                     If lblTime.Visible Then lblTime.Tag = "Stopped"
                     Dim lblFX As Label = Me.Controls.Find("lblF" & intFinger.ToString, True).OfType(Of Label).First
                     lblFX.Text = ""
                     lblFX.ImageKey = "FingerOFF"
                     arrFingers(intFinger) = (New Byte(0) {})
-                    Call subButtonsVisibility(8)
+                    Call subButtonsVisibility(stButtonPressed.EnrollFingerFinished)
                     gimgIcon = My.Resources.Client_Icon_Exclamation
                     gblnNotificationAutomaticallyCloses = False
                     gstrNotificationText = My.Resources.ResourceManager.GetString("SupremaResponse_" & bytesInput(2).ToString)
@@ -541,7 +541,7 @@ Partial Public Class frmUsers
         Try
             ' Only 255 restores the buttons. Any other reply leaves them as they are.
             If bytesInput(2) = 255 Then
-                Call subButtonsVisibility(3)
+                Call subButtonsVisibility(stButtonPressed.Cancel)
                 Call subSetUSBControlsEnabled(True)
             End If
         Catch ex As Exception
@@ -554,10 +554,10 @@ Partial Public Class frmUsers
     ''' checksum byte.
     ''' </summary>
     Private Sub subGetProductCode()
-        intUserCommand = 0
+        intUserCommand = UserCommand.GetProduct
         outputReportBuffer(1) = 1
         outputReportBuffer(2) = 4
-        outputReportBuffer(3) = 1
+        outputReportBuffer(3) = USBcommand.GetProduct
         outputReportBuffer(4) = 6
         Call ReadAndWriteToDevice(True)
     End Sub
