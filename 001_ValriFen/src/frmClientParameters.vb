@@ -1,7 +1,7 @@
 Public Class frmClientParameters
     Dim X As Integer
 
-    Private Sub frmClientServerParameters_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmClientParameters_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
         chkUseCache.Checked = gblnUseCache
     End Sub

@@ -71,7 +71,7 @@ Partial Public Class frmMain
         tsmiChangeOperatorPassword.Visible = (tvUsers.SelectedNode.Text = gstrLoginName)
     End Sub
 
-    Private Sub tsmiImportExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiImport.Click
+    Private Sub tsmiImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiImport.Click
         Dim ofdImport As New OpenFileDialog
         ofdImport.Title = My.Resources.SelectExcelForImport
         ofdImport.Filter = "Excel Files (.xls or .xlsx)|*.xls*"
@@ -251,7 +251,7 @@ Partial Public Class frmMain
         End Try
     End Sub
 
-    Private Sub tsmiClientServerParameters_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiClientParameters.Click
+    Private Sub tsmiClientParameters_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiClientParameters.Click
         frmClientParameters.Show(Me)
     End Sub
 
@@ -340,7 +340,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub tsmiServerTasks_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiPendingUpdates.Click
+    Private Sub tsmiPendingUpdates_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiPendingUpdates.Click
         glistMessageForServer.Clear()
         glistMessageForServer.Add(224)
         glistMessageForServer.Add(53)

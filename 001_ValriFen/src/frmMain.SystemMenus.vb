@@ -81,7 +81,7 @@ Partial Public Class frmMain
     End Sub
 #End Region
 #Region "TerminalsMenu"
-    Private Sub DeleteExpiredUsersFromAllReadersToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles tsmiDeleteExpiredUsersFromAllReaders.Click
+    Private Sub tsmiDeleteExpiredUsersFromAllReaders_Click(sender As System.Object, e As System.EventArgs) Handles tsmiDeleteExpiredUsersFromAllReaders.Click
         subDeleteExpiredUsersFromReader(0)
     End Sub
 
@@ -161,7 +161,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub DeleteExpiredUsersFromReaderToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles tsmiDeleteExpiredUsersFromReader.Click
+    Private Sub tsmiDeleteExpiredUsersFromReader_Click(sender As System.Object, e As System.EventArgs) Handles tsmiDeleteExpiredUsersFromReader.Click
         ' This needs a selected node whose Name is the reader number. With no selection,
         ' SelectedNode is Nothing and reading Name throws.
         subDeleteExpiredUsersFromReader(CInt(tvSystem.SelectedNode.Name))

@@ -301,7 +301,7 @@ Partial Public Class frmMain
         frmChangeOperatorPassword1.Show(Me)
     End Sub
 
-    Private Sub tsmiALAddUG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiAccessLevelAddAL.Click
+    Private Sub tsmiAccessLevelAddAL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiAccessLevelAddAL.Click
         gblnStopComm = True
 
 
@@ -383,7 +383,7 @@ Partial Public Class frmMain
         frmUsers.Show(Me)
     End Sub
 
-    Private Sub mnuWiegand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiWiegand.Click
+    Private Sub tsmiWiegand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiWiegand.Click
         frmWiegand.Show()
     End Sub
     ' ***************************************************************************************************************************

@@ -8,7 +8,7 @@ Public Class frmPendingUpdates
         End If
     End Sub
 
-    Private Sub frmServerTasks_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmPendingUpdates_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         dgvPendingUpdates.Rows.Clear()
         frmLoadingPendingUpdates.Show()
     End Sub
@@ -21,9 +21,9 @@ Public Class frmPendingUpdates
             gstrNotificationText = My.Resources.DeleteAllPendingUpdates + "?"
             NotificationStyle = 1
 
-            Dim frmNotificationServerPasswordChangedForm As New frmNotification()
+            Dim frmNotificationDeleteAllForm As New frmNotification()
 
-            If frmNotificationServerPasswordChangedForm.ShowDialog = DialogResult.Yes Then
+            If frmNotificationDeleteAllForm.ShowDialog = DialogResult.Yes Then
                 ' glistMessageForServer is shared, so it is cleared before each command to leave
                 ' no bytes from an earlier one.
                 glistMessageForServer.Clear()
@@ -126,9 +126,9 @@ Public Class frmPendingUpdates
             gstrNotificationText = My.Resources.ServerConnection_DisconectedFromServer
             NotificationStyle = 3
 
-            Dim frmNotificationServerPasswordChangedForm As New frmNotification()
+            Dim frmNotificationRefreshFailedForm As New frmNotification()
 
-            frmNotificationServerPasswordChangedForm.Show()
+            frmNotificationRefreshFailedForm.Show()
         End If
     End Sub
 End Class
