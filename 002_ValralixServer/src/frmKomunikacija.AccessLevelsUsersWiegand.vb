@@ -155,7 +155,7 @@ Partial Public Class frmKomunikacija
                                                 Dim clsTempPend As stPendingUpdate
                                                 clsTempPend.Reader = TReader
                                                 clsTempPend.User_or_ID = TUser
-                                                clsTempPend.Task = 100
+                                                clsTempPend.Task = Tasks.AddUserToBiometry
                                                 listPendingUpdates.Add(clsTempPend)
                                             Next
                                         End If
@@ -294,13 +294,13 @@ Partial Public Class frmKomunikacija
                                         If booTempID Then
                                             Dim clsTempPend As New stPendingUpdate
                                             clsTempPend.Reader = drReader("RedBr")
-                                            clsTempPend.Task = 101
+                                            clsTempPend.Task = Tasks.DeleteIDFromBiometry
                                             clsTempPend.User_or_ID = TID
                                             listPendingUpdates.Add(clsTempPend)
                                         End If
                                         Dim clsTempPend2 As New stPendingUpdate
                                         clsTempPend2.Reader = drReader("RedBr")
-                                        clsTempPend2.Task = 100
+                                        clsTempPend2.Task = Tasks.AddUserToBiometry
                                         clsTempPend2.User_or_ID = TUser
                                         listPendingUpdates.Add(clsTempPend2)
                                     End If
@@ -364,7 +364,7 @@ Partial Public Class frmKomunikacija
                                                 'dodadi Task za Brishenje/Menuvanje/Dodavanje na Korisnicki podatoci
                                                 Dim clsTempPend As New stPendingUpdate
                                                 clsTempPend.Reader = drReader("RedBr")
-                                                clsTempPend.Task = 100
+                                                clsTempPend.Task = Tasks.AddUserToBiometry
                                                 clsTempPend.User_or_ID = TUser
                                                 listPendingUpdates.Add(clsTempPend)
                                             End If
@@ -419,7 +419,7 @@ Partial Public Class frmKomunikacija
                                 'dodavame Task za Brishenje/Menuvanje/Dodavanje na Korisnicki podatoci adresirano na Biometrija Reader-ot
                                 Dim clsTempPend As New stPendingUpdate
                                 clsTempPend.Reader = drReader("RedBr")
-                                clsTempPend.Task = 101
+                                clsTempPend.Task = Tasks.DeleteIDFromBiometry
                                 clsTempPend.User_or_ID = TID
                                 listPendingUpdates.Add(clsTempPend)
                             End If

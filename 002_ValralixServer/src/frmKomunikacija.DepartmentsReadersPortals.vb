@@ -472,7 +472,7 @@ Partial Public Class frmKomunikacija
                     If fnIsBiometryWithUsers(CInt(rowR("Type"))) = True Then
                         Dim tempPending As New stPendingUpdate
                         tempPending.Reader = TReader
-                        tempPending.Task = 101
+                        tempPending.Task = Tasks.DeleteIDFromBiometry
                         tempPending.User_or_ID = TID
                         listPendingUpdates.Add(tempPending)
                     End If

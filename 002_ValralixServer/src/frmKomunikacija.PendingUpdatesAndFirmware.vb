@@ -178,7 +178,7 @@ Partial Public Class frmKomunikacija
                         If blnAdd Then
                             Dim row As New stPendingUpdate
                             row.Reader = TReader
-                            row.Task = 100
+                            row.Task = Tasks.AddUserToBiometry
                             row.User_or_ID = rowReader.Item("RedBr")
                             listPendingUpdates.Add(row)
                         End If
@@ -239,7 +239,7 @@ Partial Public Class frmKomunikacija
                     If blnAdd Then
                         Dim row As New stPendingUpdate
                         row.Reader = TReader
-                        row.Task = 100
+                        row.Task = Tasks.AddUserToBiometry
                         row.User_or_ID = rowReader.Item("RedBr")
                         listPendingUpdates.Add(row)
                     End If
@@ -298,7 +298,7 @@ Partial Public Class frmKomunikacija
                             ' skipped.
                             If glistPortals(intPortalTask).Connected Then
                                 Select Case listPendingUpdates(intCurrentUpdate).Task
-                                    Case 100
+                                    Case Tasks.AddUserToBiometry
                                         'upload user
                                         Dim row As DataRow = gdtUsers.Rows.Find(CInt(listPendingUpdates(intCurrentUpdate).User_or_ID))
                                         If IsNothing(row) Then
@@ -325,7 +325,7 @@ Partial Public Class frmKomunikacija
                                                 intCurrentUpdate = FindTask_NextValidTask(listPendingUpdates(intCurrentUpdate).Reader, intCurrentUpdate)
                                             End If
                                         End If
-                                    Case 101
+                                    Case Tasks.DeleteIDFromBiometry
                                         'delete user
                                         If fnDeleteIDFromReader(rowReaderTask, listPendingUpdates(intCurrentUpdate).User_or_ID) Then
                                             If blnBiometryLastUpdateFailed Then
@@ -435,11 +435,11 @@ Partial Public Class frmKomunikacija
     ''' Task 100 matches on user and task 101 on ID; the reader is ignored here.
     ''' </summary>
     Private Function FindTaskByID_or_User(ByVal s As stPendingUpdate) As Boolean
-        If s.Task = 100 Then
+        If s.Task = Tasks.AddUserToBiometry Then
             If s.User_or_ID = TUser Then Return True
         End If
 
-        If s.Task = 101 Then
+        If s.Task = Tasks.DeleteIDFromBiometry Then
             If s.User_or_ID = TID Then Return True
         End If
 
@@ -451,8 +451,8 @@ Partial Public Class frmKomunikacija
     End Function
 
     Private Function FindTaskBy_Reader_and_User_or_ID(ByVal s As stPendingUpdate) As Boolean
-        If (s.User_or_ID = TUser AndAlso s.Task = 100 AndAlso s.Reader = TReader) OrElse
-            (s.User_or_ID = TID AndAlso s.Task = 101 AndAlso s.Reader = TReader) Then
+        If (s.User_or_ID = TUser AndAlso s.Task = Tasks.AddUserToBiometry AndAlso s.Reader = TReader) OrElse
+            (s.User_or_ID = TID AndAlso s.Task = Tasks.DeleteIDFromBiometry AndAlso s.Reader = TReader) Then
             Return True
         Else
             Return False
