@@ -313,6 +313,8 @@ Public Class ClientTests
         IO.Directory.CreateDirectory(fnPath("Skins"))
         IO.File.WriteAllText(fnPath("Skins/Test Style.vssf"), "")
         Try
+            ' the browser is answered with resAnswer once it shows
+            Dim resAnswer As DialogResult = DialogResult.OK
             Dim tmr As New Timer With {.Interval = 100}
             AddHandler tmr.Tick, Sub()
                                      Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = Clt.My.Resources.SelectStyle)
@@ -320,7 +322,7 @@ Public Class ClientTests
                                      tmr.Stop()
                                      Dim lst As ListBox = frm.Controls.OfType(Of ListBox).Single
                                      lst.SelectedItem = "Test Style.vssf"
-                                     frm.DialogResult = DialogResult.OK
+                                     frm.DialogResult = resAnswer
                                  End Sub
             tmr.Start()
             frmM.tsmiStyle.PerformClick()
@@ -328,14 +330,8 @@ Public Class ClientTests
             Assert.Contains("Test Style.vssf", IO.File.ReadAllText(fnPath("inifile.xml")))
 
             ' the browser cancelled keeps the stored skin
-            Dim tmrCancel As New Timer With {.Interval = 100}
-            AddHandler tmrCancel.Tick, Sub()
-                                           Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = Clt.My.Resources.SelectStyle)
-                                           If IsNothing(frm) Then Exit Sub
-                                           tmrCancel.Stop()
-                                           frm.DialogResult = DialogResult.Cancel
-                                       End Sub
-            tmrCancel.Start()
+            resAnswer = DialogResult.Cancel
+            tmr.Start()
             frmM.tsmiStyle.PerformClick()
             Assert.Contains("Test Style.vssf", IO.File.ReadAllText(fnPath("inifile.xml")))
         Finally
